@@ -1,0 +1,53 @@
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuEditConvertFP As quadaRa.IconMenuItem
+    Friend WithEvents MenuEditMove As quadaRa.IconMenuItem
+    Friend WithEvents MenuEditSort As quadaRa.IconMenuItem
+    Friend WithEvents MenuEditSortAsc As quadaRa.IconMenuItem
+    Friend WithEvents MenuEditSortDes As quadaRa.IconMenuItem
+    Friend WithEvents MenuEditAddPage As quadaRa.IconMenuItem
+    Friend WithEvents MenuEditAddFolder As quadaRa.IconMenuItem
+    Friend WithEvents MenuEditDelete As quadaRa.IconMenuItem
+    Friend WithEvents MenuInsert As quadaRa.IconMenuItem
+    Friend WithEvents MenuInsertPage As quadaRa.IconMenuItem
+    Friend WithEvents MenuInsertFolder As quadaRa.IconMenuItem
+    Friend WithEvents MenuView As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewNodes As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewUndo As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewNodesExpand As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewNodesContract As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewReset As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewTextTitle As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewTextURl As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewTextMouseOver As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewTextTarget As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewSymbolNormal As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewSymbolURLStatus As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewSymbolNewFlag As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewText As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewSymbol As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewTextSymbolOpen As quadaRa.IconMenuItem
+    Friend WithEvents MenuViewTextSymbolClosed As quadaRa.IconMenuItem
+    Friend WithEvents MenuWebSite As quadaRa.IconMenuItem
+    Friend WithEvents MenuTools As quadaRa.IconMenuItem
+    Friend WithEvents MenuToolsConfirmDelete As quadaRa.IconMenuItem
+    Friend WithEvents MenuToolsDropIntoFolders As quadaRa.IconMenuItem
+    Friend WithEvents MenuToolsPreference As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindow As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowCascade As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowTileHorizontal As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowTileVertical As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowArrange As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowSep As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowMenu As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowWeb As quadaRa.IconMenuItem
+    Friend WithEvents MenuWindowProps As quadaRa.IconMenuItem
+    Friend WithEvents MenuHelp As quadaRa.IconMenuItem
+    Friend WithEvents MenuHelpContents As quadaRa.IconMenuItem
+    Friend WithEvents MenuHelpRegistration As quadaRa.IconMenuItem
+    Friend WithEvents MenuHelpAbout As quadaRa.IconMenuItem
+    Friend WithEvents MenuHelpTipOfDay As quadaRa.IconMenuItem
+    Friend WithEvents MenuHelpSupport As quadaRa.IconMenuItem
+    Friend WithEvents MenuItem3 As quadaRa.IconMenuItem
+End Class

@@ -1,0 +1,24 @@
+Partial Public Class epNumeric
+    Inherits epPanel
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'epNumeric
+        '
+        Me.Name = "epNumeric"
+
+    End Sub
+
+    Friend WithEvents mTextBoxRight As DragDropTextBox
+End Class

@@ -1,0 +1,19 @@
+Partial Class epURL
+	Inherits epPanel
+
+	Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+		If disposing AndAlso components IsNot Nothing Then
+			components.Dispose()
+		End If
+		MyBase.Dispose(disposing)
+	End Sub
+
+	Private components As System.ComponentModel.IContainer
+
+	'Required by the Windows Form Designer
+	<System.Diagnostics.DebuggerStepThrough()> _
+	Private Sub InitializeComponent()
+		components = New System.ComponentModel.Container()
+	End Sub
+
+End Class
