@@ -36,7 +36,7 @@ Public Class epImageFile
         ' before the panel is shown.
         mTextBoxRight.Text = obj.ToString
         mTextBoxRight.AutoSize = False
-        mTextBoxRight.Font = NormalFont
+        mTextBoxRight.Font = ep.NormalFont
         mBase = dtImageFile.Base
 
         PictureBox = ep.GetButton(ep.Button.Arrow)
@@ -60,7 +60,7 @@ Public Class epImageFile
     ''' without calling the base EndTransaction.
     ''' </summary>
     Public Sub EndTransaction(Optional ByVal NoEndTrans As Boolean = False)
-        mTextBoxRight.Font = NormalFont
+        mTextBoxRight.Font = ep.NormalFont
         If Not NoEndTrans Then MyBase.EndTransaction()
     End Sub
 
@@ -108,21 +108,21 @@ Public Class epImageFile
         Dim NewStatus As String = ""
         mImage.Value = mTextBoxRight.Text
         If mImage.Exists Then
-            mTextBoxRight.BackColor = ValidColour.Value
+            mTextBoxRight.BackColor = ep.ValidColour.Value
             Invalid = False
         Else
-            mTextBoxRight.BackColor = WarningColour.Value
+            mTextBoxRight.BackColor = ep.WarningColour.Value
             NewStatus = "Image File does not exist"
             Invalid = True
         End If
 
         HasChanged = True
-        mTextBoxRight.Font = BoldFont
+        mTextBoxRight.Font = ep.BoldFont
         ' The change flag is set first and cleared only when the text again equals mTypeObject's
         ' text, so undoing an edit by hand also removes the bold.
         If mTypeObject.ToString = mTextBoxRight.Text Then
             HasChanged = False
-            mTextBoxRight.Font = NormalFont
+            mTextBoxRight.Font = ep.NormalFont
         End If
 
         Status = NewStatus
@@ -142,7 +142,7 @@ Public Class epImageFile
     ''' </summary>
     Private Sub epImageFile_Reset() Handles MyBase.Reset
         mTextBoxRight.Text = mTypeObject.ToString
-        mTextBoxRight.Font = NormalFont
+        mTextBoxRight.Font = ep.NormalFont
     End Sub
 
     Private Sub mTextBoxRight_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTextBoxRight.DoubleClick
@@ -228,11 +228,11 @@ Public Class epFont
         Me.PanelRight.Controls.AddRange(New Control() {mTextBoxRight, PictureBox})
 
         mTextBoxRight.Dock = DockStyle.Fill
-        mTextBoxRight.Font = NormalFont
+        mTextBoxRight.Font = ep.NormalFont
         ' A read-only TextBox otherwise draws with the control colour, so BackColor is set
         ' explicitly on the next line.
         mTextBoxRight.ReadOnly = True
-        mTextBoxRight.BackColor = ValidColour.Value
+        mTextBoxRight.BackColor = ep.ValidColour.Value
         mTextBoxRight.BorderStyle = System.Windows.Forms.BorderStyle.None
         mTextBoxRight.Height = PanelHeight
         mTextBoxRight.AutoSize = False
@@ -246,7 +246,7 @@ Public Class epFont
 
     End Sub
     Public Sub EndTransaction(Optional ByVal NoEndTrans As Boolean = False)
-        mTextBoxRight.Font = NormalFont
+        mTextBoxRight.Font = ep.NormalFont
         If Not NoEndTrans Then MyBase.EndTransaction()
     End Sub
 
@@ -277,12 +277,12 @@ Public Class epFont
     Private Sub mTextBoxRight_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim NewStatus As String = ""
 
-        mTextBoxRight.BackColor = ValidColour.Value
+        mTextBoxRight.BackColor = ep.ValidColour.Value
         HasChanged = True
-        mTextBoxRight.Font = BoldFont
+        mTextBoxRight.Font = ep.BoldFont
         If mTypeObject.ToString = mTextBoxRight.Text Then
             HasChanged = False
-            mTextBoxRight.Font = NormalFont
+            mTextBoxRight.Font = ep.NormalFont
         End If
 
         Status = NewStatus
@@ -294,7 +294,7 @@ Public Class epFont
 
     Private Sub epFont_Reset() Handles MyBase.Reset
         mTextBoxRight.Text = mTypeObject.ToString
-        mTextBoxRight.Font = NormalFont
+        mTextBoxRight.Font = ep.NormalFont
     End Sub
 
     Private Sub mTextBoxRight_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTextBoxRight.DoubleClick
@@ -356,7 +356,7 @@ Public Class epHeading
     Private State As ep.Button
     Private mOpen As Boolean = True
 
-    Public Sub New(ByVal Label As String, ByRef Level As Integer, ByVal Desc As String)
+    Public Sub New(ByVal Label As String, Optional ByRef Level As Integer = 1, Optional ByVal Desc As String = "")
         MyBase.New(" " & Label, Nothing, Desc)
         InitializeComponent()
         ' mHeadLevel is stored before SetToolTipText and PictureBox.Visible below read it.

@@ -71,7 +71,7 @@ Public Class dtFile
             ' FileInfo.Length throws for a missing file or a directory path, and the constructor
             ' throws for an empty path; all these cases report 0 rather than an error.
             Try
-                Dim f As New IO.FileInfo(m_FileAddress)
+                Dim f As New System.IO.FileInfo(m_FileAddress)
                 Return f.Length
             Catch
                 Return 0
@@ -96,7 +96,7 @@ Public Class dtFile
             Try
                 ' The parent folder comes from FileInfo, which parses the path text; FileDirectory
                 ' below instead cuts at the last backslash and returns "" for directories.
-                Dim d As New IO.FileInfo(m_FileAddress)
+                Dim d As New System.IO.FileInfo(m_FileAddress)
                 Return d.DirectoryName
             Catch
                 Return ""
@@ -108,9 +108,9 @@ Public Class dtFile
         ' see an empty path (Exists then returns False).
         If Exists Then
             Try
-                ' IO.File.Delete only removes files; a directory path lands in the Catch, is
+                ' System.IO.File.Delete only removes files; a directory path lands in the Catch, is
                 ' logged and returns False.
-                IO.File.Delete(FullName)
+                System.IO.File.Delete(FullName)
                 m_FileAddress = ""
                 Return True
             Catch ex As Exception
@@ -127,12 +127,12 @@ Public Class dtFile
         Dim result As String
         Dim c As Integer
 
-        s = IO.Directory.GetFiles(FullName)
+        s = System.IO.Directory.GetFiles(FullName)
         ' An empty array has upper bound -1, so the count is 0; otherwise upper bound + 1, e.g.
         ' three files give bound 2 and count 3.
         If s.GetUpperBound(0) < 0 Then c = 0 Else c = s.GetUpperBound(0) + 1
         result = CStr(c) & " Files and "
-        s = IO.Directory.GetDirectories(FullName)
+        s = System.IO.Directory.GetDirectories(FullName)
         If s.GetUpperBound(0) < 0 Then c = 0 Else c = s.GetUpperBound(0) + 1
         Return result & CStr(c) & " Directories"
 
@@ -169,7 +169,7 @@ Public Class dtFile
     Public ReadOnly Property Extension() As String
         Get
             Try
-                Dim d As New IO.FileInfo(m_FileAddress)
+                Dim d As New System.IO.FileInfo(m_FileAddress)
                 ' FileInfo.Extension keeps the leading dot, e.g. ".txt"; FileType relies on this
                 ' when it builds its lookup key.
                 Return d.Extension
@@ -183,7 +183,7 @@ Public Class dtFile
             ' The three date properties return InvalidDate only when FileInfo cannot be built from
             ' the path, such as an empty or malformed address.
             Try
-                Dim d As New IO.FileInfo(m_FileAddress)
+                Dim d As New System.IO.FileInfo(m_FileAddress)
                 Return d.CreationTime
             Catch
                 Return InvalidDate
@@ -193,7 +193,7 @@ Public Class dtFile
     Public ReadOnly Property LastAccessTime() As Date
         Get
             Try
-                Dim d As New IO.FileInfo(m_FileAddress)
+                Dim d As New System.IO.FileInfo(m_FileAddress)
                 Return d.LastAccessTime
             Catch
                 Return InvalidDate
@@ -203,7 +203,7 @@ Public Class dtFile
     Public ReadOnly Property LastWriteTime() As Date
         Get
             Try
-                Dim d As New IO.FileInfo(m_FileAddress)
+                Dim d As New System.IO.FileInfo(m_FileAddress)
                 Return d.LastWriteTime
             Catch
                 Return InvalidDate

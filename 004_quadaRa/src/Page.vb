@@ -13,7 +13,7 @@ Partial Public Class epStatus
 
     'The following versions of the constructor allows for the status label to
     'be set using a string for the datatype stored in dtStatusText.
-    Public Sub New(ByVal Label As String, ByRef obj As dtStatusText, ByVal Desc As String)
+    Public Sub New(ByVal Label As String, ByRef obj As dtStatusText, Optional ByVal Desc As String = "")
 
         ' Both overloads prefix the label with two blanks before passing it to the base panel.
         MyBase.New("  " & Label, obj, Desc)

@@ -79,7 +79,7 @@ Public Class TipOfTheDay
             Dim m_const_intTrennzLen As Integer = 3
 
 
-            arrASFiles = IO.Directory.GetFiles(Functions.File.AppResources(), "tooltips*.rtf")
+            arrASFiles = System.IO.Directory.GetFiles(Functions.File.AppResources(), "tooltips*.rtf")
 
             For intI = arrASFiles.GetLowerBound(0) To arrASFiles.GetUpperBound(0)
                 Try

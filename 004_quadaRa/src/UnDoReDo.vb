@@ -190,7 +190,7 @@ Public Class UnDoReDo
             RaiseEvent SaveStatus(GetCurrentTempFile)
             SetCmds(Action)
             RedoAction(Current) = Action
-            DateStamp(Current) = quadaRa.DateStamp
+            DateStamp(Current) = ProgServices.DateStamp
             Changed(Current) = HasItChanged()
             ActionNo(Current) = TransactionNumber
         Catch ex As Exception
@@ -275,7 +275,7 @@ Public Class UnDoReDo
     Public Sub MenuViewUndoStatus()
         Dim frpEditProperty As frmEditForm
         Dim pan As Panel
-        frpEditProperty = New frmEditForm(quadaRa.ProgramName, "UNDO")
+        frpEditProperty = New frmEditForm(ProgServices.ProgramName, "UNDO")
         pan = frpEditProperty.Panel
         pan.FindForm.SuspendLayout()
         Call CreatePropertiesMenu(pan)

@@ -48,7 +48,7 @@ Public Class UserImageList
     Public Sub GetImages(ByVal Directory As String, ByVal searchPattern As String)
         Try
             Dim FileName As String
-            Dim a() As String = IO.Directory.GetFiles(Directory, searchPattern)
+            Dim a() As String = System.IO.Directory.GetFiles(Directory, searchPattern)
             Dim i As Integer
             LogFile.Write("UserImageList [" & CStr(a.GetUpperBound(0) + 1) & "]: " & Directory & searchPattern)
             For i = 0 To a.GetUpperBound(0)

@@ -48,7 +48,7 @@ Public Class dtDirectory
       Try
         ' Any exception during the check, such as one from a malformed path, is reported as the
         ' folder not existing.
-        Return IO.Directory.Exists(m_dir)
+        Return System.IO.Directory.Exists(m_dir)
       Catch
         Return False
       End Try

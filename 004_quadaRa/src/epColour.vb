@@ -7,7 +7,7 @@ Public Class epColour
     ''' Builds a row with a read-only text box for the colour's text, a borderless swatch box whose
     ''' background is the colour itself, and an arrow button, all placed in PanelRight.
     ''' </summary>
-    Public Sub New(ByVal Label As String, ByRef obj As dtColour, ByVal Desc As String)
+    Public Sub New(ByVal Label As String, ByRef obj As dtColour, Optional ByVal Desc As String = "")
         MyBase.New("  " & Label, obj, Desc)
         'This call is required by the Windows Form Designer.
         InitializeComponent()

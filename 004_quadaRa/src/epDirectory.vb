@@ -37,7 +37,7 @@ Public Class epDirectory
     End Sub
 
 
-    Public ReadOnly Property Value(ByVal obj As dtDirectory) As String
+    Default Public ReadOnly Property Value(ByVal obj As dtDirectory) As String
         Get
             If obj Is mTypeObject Then Return mTextBoxRight.Text
             MsgBox("epStringList")

@@ -102,7 +102,7 @@ Partial Public Class epNumeric
     '-----------------------------------------------------------------------------------
     'The (read only) value property of the object, held in the text box
     '-----------------------------------------------------------------------------------
-    Shadows ReadOnly Property Value(ByVal obj As dtInteger) As Integer
+    Default Shadows ReadOnly Property Value(ByVal obj As dtInteger) As Integer
         Get
             ' This is a reference check, so only the object the panel was built with gets a value.
             ' Any other object shows a message box, and the property returns the type's default,
@@ -120,7 +120,7 @@ Partial Public Class epNumeric
             End If
         End Get
     End Property
-    Shadows ReadOnly Property Value(ByVal obj As dtSingle) As Single
+    Default Shadows ReadOnly Property Value(ByVal obj As dtSingle) As Single
         Get
             If obj Is mTypeObject Then  ' Comparing the value type objects so make sure your receiving type is byref! 
                 Try
@@ -133,7 +133,7 @@ Partial Public Class epNumeric
             End If
         End Get
     End Property
-    Shadows ReadOnly Property Value(ByVal obj As dtDouble) As Double
+    Default Shadows ReadOnly Property Value(ByVal obj As dtDouble) As Double
         Get
             If obj Is mTypeObject Then   ' Comparing the value type objects so make sure your receiving type is byref! 
                 Try

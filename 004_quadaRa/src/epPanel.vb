@@ -97,6 +97,14 @@ Public Class epPanel
     ''' Removes the editor area and the splitter. Leaving Splitter1 as Nothing is how the splitter
     ''' handler recognises a heading and leaves its label width alone.
     ''' </summary>
+    ''' <summary>
+    ''' Repaints the dividing-line background, as epPanel.New set it, in the given colour.
+    ''' </summary>
+    Public Sub SetBackColor(ByVal C As Color)
+        Me.BackColor = C
+        PanelX.BackColor = C
+    End Sub
+
     Friend Sub MakeIntoHeading()
         Me.PanelX.Controls.Remove(Me.mPanelRight)
         Me.PanelX.Controls.Remove(Me.Splitter1)

@@ -22,7 +22,7 @@ Public Class frmEditForm
 
         mUsage = Usage
 
-        GetFormPosition(Me, "apiEditForm" & mUsage)
+        Config.GetFormPosition(Me, "apiEditForm" & mUsage)
 
         Me.ToolBar1.Visible = False
         Me.AllowDrop = True
@@ -45,7 +45,7 @@ Public Class frmEditForm
 
         mUsage = Usage
 
-        GetFormPosition(Me, "apiEditForm" & mUsage)
+        Config.GetFormPosition(Me, "apiEditForm" & mUsage)
 
         Me.ToolBar1.Visible = False
         Me.AllowDrop = AllowDrop
@@ -132,7 +132,7 @@ Public Class frmEditForm
     Private Sub frmEditForm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         ' Save the size and position of the form
-        SaveFormPosition(Me, "apiEditForm" & mUsage)
+        Config.SaveFormPosition(Me, "apiEditForm" & mUsage)
 
     End Sub
 

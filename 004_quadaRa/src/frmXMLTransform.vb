@@ -199,7 +199,7 @@ Public Class frmXMLTransform
         Try
             ' A three-letter extension pattern also matches longer extensions, so ".xslt" files
             ' appear too.
-            FindFile = IO.Directory.GetFiles(Dir, "*.xsl")
+            FindFile = System.IO.Directory.GetFiles(Dir, "*.xsl")
             For FileCount = 0 To UBound(FindFile)
                 f.Value = FindFile(FileCount)
                 item = New ListViewItem()

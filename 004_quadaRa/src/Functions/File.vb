@@ -192,7 +192,7 @@ Public Class File
         Dim fs As System.IO.FileStream
         Dim pbar As New ProgressBar(Action, 0, 20)
         Try
-            fs = New System.IO.FileStream(Filename, IO.FileMode.Create)
+            fs = New System.IO.FileStream(Filename, System.IO.FileMode.Create)
             Dim w As New System.IO.BinaryWriter(fs)
             pbar.Show()
             ' Folder.Length + 1 covers the folder and its trailing backslash, so stored names are
@@ -224,7 +224,7 @@ Public Class File
         Dim L As Long
         Dim pos As Long
         Dim B As Byte
-        Dim r As IO.BinaryReader
+        Dim r As System.IO.BinaryReader
 
         ' Files and subfolders are visited only when Dir returns a name for Folder\*.*.
         Filename = Dir(Folder & "\*.*")
@@ -242,7 +242,7 @@ Public Class File
                 Next
 
                 If Not bIgnore Then
-                    fs = New System.IO.FileStream(Files(I), IO.FileMode.Open)
+                    fs = New System.IO.FileStream(Files(I), System.IO.FileMode.Open)
                     r = New System.IO.BinaryReader(fs)
                     L = r.BaseStream.Length
                     Filename = Files(I)
@@ -286,15 +286,15 @@ Public Class File
         Dim fs As System.IO.FileStream
         Dim fs2 As System.IO.FileStream
         Dim FileOut As String
-        Dim r As IO.BinaryReader
-        Dim w As IO.BinaryWriter
+        Dim r As System.IO.BinaryReader
+        Dim w As System.IO.BinaryWriter
         Dim pr As ProgressBar
 
         Try
             pr = New ProgressBar(Action, 0, 300)
             dt = New dtFile("")
             CsvLine = New CSV("")
-            fs = New System.IO.FileStream(Filename, IO.FileMode.Open)
+            fs = New System.IO.FileStream(Filename, System.IO.FileMode.Open)
             r = New System.IO.BinaryReader(fs)
             pr.Show()
             ' Each pass reads one length-prefixed header string and then exactly L content bytes,
@@ -319,8 +319,8 @@ Public Class File
                     ' CreateDirectory does nothing when that folder already exists.
                     System.IO.Directory.CreateDirectory(dt.FileDirectory)
                     ' FileMode.Create overwrites an existing file of the same name.
-                    fs2 = New System.IO.FileStream(File, IO.FileMode.Create)
-                    w = New IO.BinaryWriter(fs2)
+                    fs2 = New System.IO.FileStream(File, System.IO.FileMode.Create)
+                    w = New System.IO.BinaryWriter(fs2)
                     For pos = 1 To L
                         B = r.ReadByte()
                         w.Write(B)
