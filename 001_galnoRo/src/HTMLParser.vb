@@ -13,13 +13,14 @@ Partial Public Class HTMLParser
     Public Event FinishedParsing(ByVal URL As String)
 
     ''' <summary>
-    ''' SetString stores the chosen value in mAction. The values are Short and 2 is not defined,
-    ''' so UpdateLinks sits at 3.
+    ''' SetString stores the chosen value in mAction. HTML colours the source and Links gathers
+    ''' the links into Links.
     ''' </summary>
     Public Enum ParseAction As Short
         None = -1
         Parse = 0
         Links = 1
+        HTML = 2
         UpdateLinks = 3
     End Enum
 
@@ -115,8 +116,8 @@ Partial Public Class HTMLParser
         Dim i As Integer
         ' Starting at 1 with an empty expected end tag marks the top level: colours and mLinks
         ' are reset, and reaching the end of the string is not an error. The return is 1 on
-        ' success and 2 when an error stopped the scan.
-        i = HTMLParseString(1, "", True, Rich)
+        ' success and 2 when an error stopped the scan. Only the HTML action colours the source.
+        i = HTMLParseString(1, "", mAction = ParseAction.HTML, Rich)
 
         ' Raised even when HTMLParseString returned 2.
         RaiseEvent FinishedParsing(mURL)
@@ -939,6 +940,77 @@ Partial Public Class HTMLParser
         End Select
 
         Return CheckTag
+    End Function
+
+    ''' <summary>
+    ''' mStr is a tag's attribute text, still ending with its '&gt;', and istart the 1-based
+    ''' position of its first character. Names take pAttrColour and the rest of the tag red, as
+    ''' after an invalid tag name; the '&gt;' takes pTagColour. Under the Links action each link
+    ''' attribute (Attrib.isLink) adds its status and value to mLinks. Returns the number of
+    ''' attributes. Example: "href=x>" at 4 paints "href" at indices 3 to 6 and returns 1.
+    ''' </summary>
+    Private Function ProcessAttrTags(ByVal mStr As String, ByVal istart As Integer, _
+    ByVal ColourCode As Boolean, ByVal RichText As RichTextBox) As Integer
+        Dim i As Integer = 1, j As Integer, iLen As Integer = Len(mStr) - 1
+        Dim Att As Attrib, Quote As String
+
+        If ColourCode Then
+            RichText.SelectionStart = istart - 1
+            RichText.SelectionLength = iLen
+            RichText.SelectionFont = FontNormal
+            RichText.SelectionColor = Color.Red
+            RichText.SelectionStart = istart + iLen - 1
+            RichText.SelectionLength = 1
+            RichText.SelectionFont = FontBold
+            RichText.SelectionColor = pTagColour
+        End If
+
+        While i <= iLen
+            ' Blanks and the '/' of "<br />" separate attributes.
+            If InStr(" /", Mid(mStr, i, 1)) > 0 Then
+                i += 1
+                Continue While
+            End If
+            ' The name runs to a blank, '=' or the '>'.
+            j = i
+            While j <= iLen AndAlso InStr(" =", Mid(mStr, j, 1)) = 0
+                j += 1
+            End While
+            Att = New Attrib(Mid(mStr, i, j - i))
+            ProcessAttrTags += 1
+            If ColourCode Then
+                RichText.SelectionStart = istart + i - 2
+                RichText.SelectionLength = j - i
+                RichText.SelectionFont = FontBold
+                RichText.SelectionColor = pAttrColour
+            End If
+
+            ' A value follows an '=', quoted or running to the next blank.
+            i = j
+            While Mid(mStr, i, 1) = " "
+                i += 1
+            End While
+            If Mid(mStr, i, 1) = "=" Then
+                i += 1
+                While Mid(mStr, i, 1) = " "
+                    i += 1
+                End While
+                Quote = Mid(mStr, i, 1)
+                If Quote = Chr(34) Or Quote = "'" Then
+                    i += 1
+                    j = InStr(i, mStr, Quote)
+                    If j = 0 Then j = iLen + 1
+                Else
+                    j = InStr(i, mStr, " ")
+                    If j = 0 Then j = iLen + 1
+                End If
+                Att.Value = FromXML(Mid(mStr, i, j - i))
+                If mAction = ParseAction.Links AndAlso Att.isLink Then
+                    mLinks += Att(mBase) & " " & Att.Value & vbCrLf
+                End If
+                i = j + 1
+            End If
+        End While
     End Function
 
     ''' <summary>

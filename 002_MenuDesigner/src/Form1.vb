@@ -397,7 +397,7 @@ Partial Public Class frmMain : Inherits System.Windows.Forms.Form
     ''' </summary>
     Private Sub MenuTreeOnly_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuTreeOnly.Click
         If MDWebSite Is Nothing Then Exit Sub
-        MDWebSite.ViewSwap(DisplayMode.TreeView)
+        MDWebSite.ViewSwap(DisplayMode.TreeOnly)
     End Sub
 
     ''' <summary>
@@ -493,7 +493,7 @@ Partial Public Class frmMain : Inherits System.Windows.Forms.Form
                 MenuSource.Checked = True
             Case DisplayMode.Statistics
                 MenuStatistics.Checked = True
-            Case DisplayMode.TreeView
+            Case DisplayMode.TreeOnly
                 MenuTreeOnly.Checked = True
         End Select
     End Sub

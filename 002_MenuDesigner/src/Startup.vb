@@ -11,8 +11,6 @@ Friend Module Startup
 
         Dim MainFrm As System.Windows.Forms.Form
 
-        Threading.Thread.CurrentThread.ApartmentState = Threading.ApartmentState.STA
-
         'Missing line of code that Microsoft forgot
         Dim cte As New quadaRa.CustomExceptionHandler
         ' The handler is hooked before Application.Run, so exceptions raised inside the message

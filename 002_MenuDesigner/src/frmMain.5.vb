@@ -302,7 +302,7 @@ Partial Public Class frmMain
     AddHandler mUnDoReDo.SaveStatus, AddressOf SaveStatus
     AddHandler mUnDoReDo.RestoreStatus, AddressOf RestoreStatus
 
-    GetFormPosition(Me, "Main") 'last to make sure screen size has finished being set
+    Config.GetFormPosition(Me, "Main") 'last to make sure screen size has finished being set
     Me.Show()
 
     'show tips at startup
@@ -828,7 +828,7 @@ Partial Public Class frmMain
     Catch e As Exception
       ' If the file cannot be opened, the undo object is told through FileError with the
       ' exception, and no snapshot is written.
-      mUnDoReDo.FileError(quadaRa.UnDoReDo.FileErr.SaveFileOpen, e)
+      mUnDoReDo.FileError(quadaRa.UnDoReDo.FileErr.Saving, e)
       FileClose(FileNum)
       Exit Sub
     End Try
@@ -855,7 +855,7 @@ Partial Public Class frmMain
     Try
       FileOpen(FileNum, FileName, OpenMode.Input)
     Catch e As Exception
-      mUnDoReDo.FileError(quadaRa.UnDoReDo.FileErr.RestoreFileOpen, e)
+      mUnDoReDo.FileError(quadaRa.UnDoReDo.FileErr.Restoring, e)
       FileClose(FileNum)
       Exit Sub
     End Try

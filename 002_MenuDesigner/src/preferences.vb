@@ -94,7 +94,7 @@ Public Class Preferences
     ''' A value not matched by the cases shows a message and then leaves the getter without a
     ''' Return, so the result is False.
     ''' </summary>
-    Public ReadOnly Property GetPreference(ByVal Type As Type) As Boolean
+    Default Public ReadOnly Property GetPreference(ByVal Type As Type) As Boolean
         Get
             Select Case Type
                 Case Type.ConfirmDelete

@@ -179,7 +179,7 @@ Public Class ProgServices
     ''' changed flag and counter always advance, but saving, logging and status text happen only
     ''' when an undo/redo object exists. Example log line: "Action(3) Delete (row 3)".
     ''' </summary>
-    Public Shared Sub EndTransaction(ByVal Action As String, ByVal Which As String)
+    Public Shared Sub EndTransaction(ByVal Action As String, Optional ByVal Which As String = "")
         If Which <> "" Then
             Which = " (" & Which & ")"
         End If

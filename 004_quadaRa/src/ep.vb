@@ -52,6 +52,12 @@ Public Class ep
   Public Sub New()
     MyBase.New()
     InitializeComponent()
+    ' No image stream ships in the form's resources, so each button gets a framed placeholder.
+    For Each b As String In [Enum].GetNames(GetType(Button))
+      Dim bmp As New Bitmap(16, 16)
+      Graphics.FromImage(bmp).DrawRectangle(Pens.Gray, 2, 2, 11, 11)
+      ImageList1.Images.Add(b, bmp)
+    Next
   End Sub
 
   ''' <summary>

@@ -811,7 +811,7 @@ Partial Public Class WebTree
         If Not (TV.SelectedNode Is Nothing) Then
             File = TV.SelectedNode.FullPath
             ' File.Exists is false for folders, so Edit works only on files.
-            If IO.File.Exists(File) Then
+            If System.IO.File.Exists(File) Then
 
                 Try
                     ProgServices.MouseHourGlass()
@@ -975,6 +975,35 @@ Partial Public Class WebTree
         mFile.CreatePropertiesMenu(mPanel)
 
     End Function
+    ''' <summary>
+    ''' Parses the file on ParserThread with galnoRo's HTMLParser: the HTML action colours the
+    ''' source and Links gathers the links. Parser_FinishedParsing shows the result on the UI
+    ''' thread. A parse still running is waited for, since the one parser is reused.
+    ''' </summary>
+    Private Sub DisplaySource(ByVal File As String, ByVal Action As galnoRo.HTMLParser.ParseAction)
+        If Parser Is Nothing Then
+            Parser = New galnoRo.HTMLParser
+            ' The event comes on the parser's thread; the result is shown on the UI thread, once
+            ' the parser is idle.
+            AddHandler Parser.FinishedParsing, Sub(URL As String) mRichText.BeginInvoke(New MethodInvoker( _
+                Sub()
+                    ParserThread.Join()
+                    Parser_FinishedParsing(URL)
+                End Sub))
+        End If
+        If Not (ParserThread Is Nothing) Then ParserThread.Join()
+
+        CurrentURL = File
+        CurrentAction = Action
+        mRichText.Text = ""
+        If Not System.IO.File.Exists(File) Then Exit Sub
+
+        Parser.SetString(System.IO.File.ReadAllText(File), File, Action)
+        mNoParsing += 1
+        ParserThread = New Thread(AddressOf Parser.Parse)
+        ParserThread.IsBackground = True
+        ParserThread.Start()
+    End Sub
     Private Sub Parser_FinishedParsing(ByVal URL As String)
         mNoParsing -= 1
 
