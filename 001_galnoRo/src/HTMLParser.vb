@@ -946,7 +946,8 @@ Partial Public Class HTMLParser
     ''' mStr is a tag's attribute text, still ending with its '&gt;', and istart the 1-based
     ''' position of its first character. Names take pAttrColour and the rest of the tag red, as
     ''' after an invalid tag name; the '&gt;' takes pTagColour. Under the Links action each link
-    ''' attribute (Attrib.isLink) adds its status and value to mLinks. Returns the number of
+    ''' attribute (Attrib.isLink) adds a line to mLinks: its status, from Attrib's default
+    ''' property against the page's URL, and its value. Returns the number of
     ''' attributes. Example: "href=x>" at 4 paints "href" at indices 3 to 6 and returns 1.
     ''' </summary>
     Private Function ProcessAttrTags(ByVal mStr As String, ByVal istart As Integer, _
@@ -999,14 +1000,13 @@ Partial Public Class HTMLParser
                 If Quote = Chr(34) Or Quote = "'" Then
                     i += 1
                     j = InStr(i, mStr, Quote)
-                    If j = 0 Then j = iLen + 1
                 Else
                     j = InStr(i, mStr, " ")
-                    If j = 0 Then j = iLen + 1
                 End If
+                If j = 0 Then j = iLen + 1
                 Att.Value = FromXML(Mid(mStr, i, j - i))
                 If mAction = ParseAction.Links AndAlso Att.isLink Then
-                    mLinks += Att(mBase) & " " & Att.Value & vbCrLf
+                    mLinks += Att(mURL) & " " & Att.Value & vbCrLf
                 End If
                 i = j + 1
             End If

@@ -183,7 +183,7 @@ Partial Public Class frmMain
     PanelIns.ToolTipText = "Current time"
 
     'start the new status bar
-    MenuStatus.Init(PanelText, PanelNew, PanelIns, PanelCaps)
+    MenuStatus.Init(PanelText, PanelNew, PanelCaps, PanelIns)
   End Sub
   ''' <summary>
   ''' Routes each toolbar click to the matching menu item's PerformClick, so the toolbar and the
@@ -320,6 +320,7 @@ Partial Public Class frmMain
     SetCommands(CmdStatus.Initial)
 
     ' Each tick runs OnTimedEvent, which refreshes the date and time panels through MenuStatus.
+    aTimer.SynchronizingObject = Me
     AddHandler aTimer.Elapsed, New ElapsedEventHandler(AddressOf OnTimedEvent)
 
     'Set the Interval to half a second.

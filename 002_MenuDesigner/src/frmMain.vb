@@ -16,9 +16,9 @@ Partial Public Class frmMain
     ''' </summary>
     Private WithEvents MenuTree As ixberoThisApp.MenuTree
     ''' <summary>
-    ''' Stays Nothing until code assigns it, so any use must come after that assignment.
+    ''' The empty page the web window shows for a node without a URL.
     ''' </summary>
-    Private BlankHTML As String
+    Private BlankHTML As String = quadaRa.Functions.File.AppResources & "\blank.html"
     Private mPreferences As Preferences '**needed globally
     ''' <summary>
     ''' Defaults to False when the form is created; any code that sets it to True has to clear it
@@ -42,7 +42,7 @@ Partial Public Class frmMain
     ''' is set, so an Elapsed handler that touches this form or its controls has to marshal the call
     ''' to the UI thread.
     ''' </summary>
-    Private aTimer As System.Timers.Timer 'autoSave
+    Private aTimer As New System.Timers.Timer 'autoSave
     Private mConfirmDelete As OnOffIndicator
     ''' <summary>
     ''' Nothing until assigned, so code reading it must allow for no start file having been given.
@@ -71,7 +71,7 @@ Partial Public Class frmMain
     Private m_LastNode As ixberoThisApp.MenuNode
     Private m_Registration As quadaRa.Registration
     '
-    Private ClipBoard As quadaRa.myClipboard.Text '** the cut & paste text
+    Private ClipBoard As New quadaRa.myClipboard.Text '** the cut & paste text
     ''' <summary>
     ''' Like m_LastNode, this refers to a node object and stays Nothing until assigned, so it must
     ''' be checked before use.

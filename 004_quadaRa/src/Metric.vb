@@ -22,22 +22,11 @@ Public Class Metric
 	
 
 	''' <summary>
-	''' Calls twice: with length 0 to get the needed size, then with a buffer of that size. A
-	''' LOCALE_IMEASURE value of "0" means metric, so only that result returns True.
+	''' The user's region tells whether the metric system is used; kernel32's locale call is not
+	''' to be had here.
 	''' </summary>
 	Public Shared Function IsCurrentUserUsingMetric() As Boolean
-		' Returns the units of measurement used 
-		Const LOCALE_USER_DEFAULT As Integer = 1024
-		Const LOCALE_IMEASURE As Integer = 13
-		Dim blen As Integer
-		Dim buf As String
-		Dim Temp As String
-
-		Temp = vbNullString
-		blen = GetLocaleInfo(LOCALE_USER_DEFAULT, LOCALE_IMEASURE, Temp, 0)
-		buf = New String("."c, blen)
-		GetLocaleInfo(LOCALE_USER_DEFAULT, LOCALE_IMEASURE, buf, blen)
-		Return (buf.StartsWith("0"))
+		Return System.Globalization.RegionInfo.CurrentRegion.IsMetric
 	End Function
 
 End Class

@@ -33,7 +33,7 @@ Public Class UserImageList
     ''' </summary>
     Private Function Add(ByVal FileName As String) As Boolean
         Try
-            Dim Img As System.Drawing.Image = System.Drawing.Image.FromFile(FileName)
+            Dim Img As System.Drawing.Image = System.Drawing.Image.FromFile(FileName.Replace("\", "/"))
             mImageList.Images.Add(Img)
             mFileNames.Add(FileName, FileName)
             Add = True
@@ -52,7 +52,8 @@ Public Class UserImageList
             Dim i As Integer
             LogFile.Write("UserImageList [" & CStr(a.GetUpperBound(0) + 1) & "]: " & Directory & searchPattern)
             For i = 0 To a.GetUpperBound(0)
-                FileName = a(i)
+                ' Named as callers spell them: the folder as given, a backslash and the file name.
+                FileName = Directory & "\" & System.IO.Path.GetFileName(a(i))
                 mBacklogNames.Add(FileName, FileName)
             Next i
         Catch

@@ -49,7 +49,7 @@ Public Class epSymbolFile
 		' anything.
 		If mTextBoxRight.Text <> "" Then
 			Try
-				SymbolBox.Image = Image.FromFile(mTextBoxRight.Text)
+				SymbolBox.Image = Image.FromFile(mTextBoxRight.Text.Replace("\", "/"))
 				SymbolBox.BackColor = ep.ValidColour.Value
 				mTextBoxRight.BackColor = ep.ValidColour.Value
 				Status = ""
@@ -198,7 +198,7 @@ Public Class epSymbolFile
 			Try
 				' On failure this path shows a message box and leaves both colours unchanged,
 				' unlike the constructor.
-				SymbolBox.Image = Image.FromFile(mTextBoxRight.Text)
+				SymbolBox.Image = Image.FromFile(mTextBoxRight.Text.Replace("\", "/"))
 				Invalid = False
 				Status = ""
 			Catch ex As Exception

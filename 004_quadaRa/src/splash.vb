@@ -61,7 +61,7 @@ Public Class Splash
         Set(ByVal Value As String)
             Try
                 ' Stretching makes any picture fill the 48 by 48 box.
-                ProgramPic.Image = System.Drawing.Image.FromFile(Value)
+                ProgramPic.Image = System.Drawing.Image.FromFile(Value.Replace("\", "/"))
                 ProgramPic.SizeMode = PictureBoxSizeMode.StretchImage
             Catch
                 'error ignore

@@ -977,30 +977,25 @@ Partial Public Class WebTree
     End Function
     ''' <summary>
     ''' Parses the file on ParserThread with galnoRo's HTMLParser: the HTML action colours the
-    ''' source and Links gathers the links. Parser_FinishedParsing shows the result on the UI
-    ''' thread. A parse still running is waited for, since the one parser is reused.
+    ''' source and Links gathers the links. Each call makes a new parser, so one still running is
+    ''' left alone and only the latest, Parser, reaches Parser_FinishedParsing.
     ''' </summary>
     Private Sub DisplaySource(ByVal File As String, ByVal Action As galnoRo.HTMLParser.ParseAction)
-        If Parser Is Nothing Then
-            Parser = New galnoRo.HTMLParser
-            ' The event comes on the parser's thread; the result is shown on the UI thread, once
-            ' the parser is idle.
-            AddHandler Parser.FinishedParsing, Sub(URL As String) mRichText.BeginInvoke(New MethodInvoker( _
-                Sub()
-                    ParserThread.Join()
-                    Parser_FinishedParsing(URL)
-                End Sub))
-        End If
-        If Not (ParserThread Is Nothing) Then ParserThread.Join()
-
         CurrentURL = File
         CurrentAction = Action
         mRichText.Text = ""
         If Not System.IO.File.Exists(File) Then Exit Sub
 
-        Parser.SetString(System.IO.File.ReadAllText(File), File, Action)
+        Dim P As New galnoRo.HTMLParser
+        ' The event comes on the parser's thread; the result is shown on the UI thread.
+        AddHandler P.FinishedParsing, Sub(URL As String) If mRichText.IsHandleCreated Then mRichText.BeginInvoke(New MethodInvoker( _
+            Sub()
+                If P Is Parser Then Parser_FinishedParsing(URL) Else mNoParsing -= 1
+            End Sub))
+        Parser = P
+        P.SetString(System.IO.File.ReadAllText(File), File, Action)
         mNoParsing += 1
-        ParserThread = New Thread(AddressOf Parser.Parse)
+        ParserThread = New Thread(AddressOf P.Parse)
         ParserThread.IsBackground = True
         ParserThread.Start()
     End Sub

@@ -342,7 +342,7 @@ Public Class MenuStyle
         If mBackgroundImage.Value <> "" Then
             'Will normally call this further down the code because can only set one or the other then when set to '' will swap!
             Try
-                mMenuTree.BackgroundImage = Image.FromFile(mBackgroundImage.FullAddr)
+                mMenuTree.BackgroundImage = Image.FromFile(mBackgroundImage.FullAddr.Replace("\", "/"))
                 mMenuTree.BackColor = New Color
             Catch ex As Exception
                 Msg.FileErr("Image Error", "Unable to load Background image", ex)

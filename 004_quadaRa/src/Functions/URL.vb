@@ -32,7 +32,7 @@ Public Class URL
 
     ''' <summary>
     ''' Makes FullURL relative to BaseDir, both absolute paths. A missing base, or a FullURL without
-    ''' a drive colon, is reported through Msg.FatalErrMsg and gives "".
+    ''' a drive colon or a leading root slash, is reported through Msg.FatalErrMsg and gives "".
     ''' </summary>
     Public Shared Function ToRelAddr(ByVal FullURL As String, _
                                ByVal BaseDir As String) As String
@@ -55,7 +55,7 @@ Public Class URL
         If LCase(Mid(FullURL, 1, 4)) = "ftp:" Then Return FullURL
         If LCase(Mid(FullURL, 1, 7)) = "mailto:" Then Return FullURL
 
-        If InStr(FullURL, ":", CompareMethod.Text) = 0 Then
+        If InStr(FullURL, ":", CompareMethod.Text) = 0 And Not FullURL.StartsWith("\") Then
             Try
                 Throw New Exception( _
                  "Full URL does not contain a Drive reference FullURL=" & FullURL)
