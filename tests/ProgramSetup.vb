@@ -1,12 +1,21 @@
 ''' <summary>
-''' Tests that reach the program's own services derive from this: the program's name is set as
-''' Startup.Main sets it, so ProgServices shows no message box.
+''' Tests that reach the program's own services derive from this: the program's name is set and
+''' the log started as Startup.Main does, so ProgServices shows no message box. The program's
+''' folder is the tests' own, where the build copies its resources, not the test host's.
 ''' </summary>
 Public MustInherit Class ProgramSetup
     Shared Sub New()
+        Dim Folder As String = System.IO.Path.GetDirectoryName(New Uri(GetType(ProgramSetup).Assembly.CodeBase).LocalPath)
+        Dim Files As Type = GetType(quadaRa.Functions.File)
+        Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
+        Files.GetField("mDir", Flags).SetValue(Nothing, Folder)
+        Files.GetField("m_ResourcesDir", Flags).SetValue(Nothing, Folder & "\resources")
         quadaRa.ProgServices.Start()
         quadaRa.ProgServices.ProgramName = "Menu Designer"
         quadaRa.ProgServices.ProgramVersion = "3.2"
+        quadaRa.LogFile.Initialise()
+        ' As Startup.Main closes the log after its form: the log's thread ends before the run does.
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() quadaRa.LogFile.Close()
     End Sub
 
     ''' <summary>A new empty folder under the system's temporary folder.</summary>
