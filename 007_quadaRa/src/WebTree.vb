@@ -28,8 +28,7 @@ Partial Public Class WebTree
     ''' <summary>
     ''' Selects what Display shows for the selected node: TreeOnly shows nothing, Statistics fills
     ''' the panel with file details, PreView navigates the browser, and Source and Links pass the
-    ''' file to DisplaySource; PreViewOnly has no case in Display, so selecting a node does nothing
-    ''' in that mode.
+    ''' file to DisplaySource; PreViewOnly navigates the browser as PreView does.
     ''' </summary>
     Public Enum DisplayMode
         TreeOnly
@@ -951,7 +950,7 @@ Partial Public Class WebTree
             Case DisplayMode.TreeOnly
             Case DisplayMode.Statistics
                 DisplayDetails(File)
-            Case DisplayMode.PreView
+            Case DisplayMode.PreView, DisplayMode.PreViewOnly
                 DisplayPage(File)
             Case DisplayMode.Source
                 DisplaySource(File, galnoRo.HTMLParser.ParseAction.HTML)
