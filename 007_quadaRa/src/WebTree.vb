@@ -301,9 +301,9 @@ Partial Public Class WebTree
         Dim found As Boolean = False
 
         ' The site prefix match is case-sensitive. Mid skips the prefix plus its separator: with
-        ' site "C:\Site" and dir "C:\Site\a\b", the rest is "a\b", split into {"a","b"}, and the
-        ' tree is opened at a, then b.
-        If InStr(dir, mWebSiteDir) = 1 Then
+        ' site "C:\Site" and dir "C:\Site\a\b" (or "C:/Site/a/b"), the rest is "a\b", split into
+        ' {"a","b"}, and the tree is opened at a, then b.
+        If InStr(Functions.URL.ConvertForwardSlash(dir), mWebSiteDir) = 1 Then
             dir = Mid(dir, Len(mWebSiteDir) + 2)
 
             Dirs = Split(Functions.URL.ConvertForwardSlash(dir), "\")
