@@ -818,7 +818,7 @@ Partial Public Class WebTree
                     start.Verb = "Edit"
                     RaiseEvent DisplayStatusText("Loading Editor for file: " & TV.SelectedNode.Text)
                     ' The "Edit" verb opens the file with the program registered to edit its type.
-                    Process.Start(start)
+                    ShellVerbs.EditVerb.Start(start)
                     ProgServices.MouseNormal()
 
                 Catch Error1
