@@ -284,13 +284,13 @@ Public Class WebSiteForm
 
         SuspendLayout()
 
-        ' MergeOrder together with MenuMerge.Replace controls how this menu combines when Windows
-        ' Forms merges it with another menu at the same merge position.
+        ' MergeOrder 41 with MenuMerge.Add places this menu after the main menu's item of the same
+        ' order when the two are merged (Mono's Replace removes the main menu's first item instead).
         MenuViewWebSite.MergeOrder = 41
         MainMenu1.MenuItems.AddRange(New IconMenuItem() {MenuViewWebSite})
 
         MenuViewWebSite.MenuItems.AddRange(New IconMenuItem() {MenuBrowse, MenuView, MenuPreview})
-        MenuViewWebSite.MergeType = MenuMerge.Replace
+        MenuViewWebSite.MergeType = MenuMerge.Add
 
         MenuBrowse.MenuItems.AddRange(New IconMenuItem() {MenuViewAll, MenuViewHTMLOnly, MenuViewExcludeFP, MenuViewRefresh})
         MenuView.MenuItems.AddRange(New IconMenuItem() {MenuViewTreeOnly, MenuViewPreview, MenuViewPreviewOnly, _
