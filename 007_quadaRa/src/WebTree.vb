@@ -28,8 +28,7 @@ Partial Public Class WebTree
     ''' <summary>
     ''' Selects what Display shows for the selected node: TreeOnly shows nothing, Statistics fills
     ''' the panel with file details, PreView navigates the browser, and Source and Links pass the
-    ''' file to DisplaySource; PreViewOnly has no case in Display, so selecting a node does nothing
-    ''' in that mode.
+    ''' file to DisplaySource; PreViewOnly navigates the browser as PreView does.
     ''' </summary>
     Public Enum DisplayMode
         TreeOnly
@@ -302,9 +301,9 @@ Partial Public Class WebTree
         Dim found As Boolean = False
 
         ' The site prefix match is case-sensitive. Mid skips the prefix plus its separator: with
-        ' site "C:\Site" and dir "C:\Site\a\b", the rest is "a\b", split into {"a","b"}, and the
-        ' tree is opened at a, then b.
-        If InStr(dir, mWebSiteDir) = 1 Then
+        ' site "C:\Site" and dir "C:\Site\a\b" (or "C:/Site/a/b"), the rest is "a\b", split into
+        ' {"a","b"}, and the tree is opened at a, then b.
+        If InStr(Functions.URL.ConvertForwardSlash(dir), mWebSiteDir) = 1 Then
             dir = Mid(dir, Len(mWebSiteDir) + 2)
 
             Dirs = Split(Functions.URL.ConvertForwardSlash(dir), "\")
@@ -819,7 +818,7 @@ Partial Public Class WebTree
                     start.Verb = "Edit"
                     RaiseEvent DisplayStatusText("Loading Editor for file: " & TV.SelectedNode.Text)
                     ' The "Edit" verb opens the file with the program registered to edit its type.
-                    Process.Start(start)
+                    ShellVerbs.EditVerb.Start(start)
                     ProgServices.MouseNormal()
 
                 Catch Error1
@@ -951,7 +950,7 @@ Partial Public Class WebTree
             Case DisplayMode.TreeOnly
             Case DisplayMode.Statistics
                 DisplayDetails(File)
-            Case DisplayMode.PreView
+            Case DisplayMode.PreView, DisplayMode.PreViewOnly
                 DisplayPage(File)
             Case DisplayMode.Source
                 DisplaySource(File, galnoRo.HTMLParser.ParseAction.HTML)
