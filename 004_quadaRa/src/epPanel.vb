@@ -94,10 +94,6 @@ Public Class epPanel
     End Sub
 
     ''' <summary>
-    ''' Removes the editor area and the splitter. Leaving Splitter1 as Nothing is how the splitter
-    ''' handler recognises a heading and leaves its label width alone.
-    ''' </summary>
-    ''' <summary>
     ''' Repaints the dividing-line background, as epPanel.New set it, in the given colour.
     ''' </summary>
     Public Sub SetBackColor(ByVal C As Color)
@@ -105,6 +101,10 @@ Public Class epPanel
         PanelX.BackColor = C
     End Sub
 
+    ''' <summary>
+    ''' Removes the editor area and the splitter. Leaving Splitter1 as Nothing is how the splitter
+    ''' handler recognises a heading and leaves its label width alone.
+    ''' </summary>
     Friend Sub MakeIntoHeading()
         Me.PanelX.Controls.Remove(Me.mPanelRight)
         Me.PanelX.Controls.Remove(Me.Splitter1)
@@ -375,8 +375,9 @@ Public Class epPanel
 #Region "Validation at panel level"
     Private Sub epPanel_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Validating
         ' While Invalid is set, the panel shows the current status and cancels validation, so
-        ' focus cannot leave the panel.
-        If mInvalid Then
+        ' focus cannot leave the panel. A disabled panel never holds focus, so closing the form,
+        ' which validates every panel under Mono, passes it by.
+        If mInvalid AndAlso Enabled Then
             Functions.Msg.ProgMsg("Edit", "Value is not valid - respecify" & vbCrLf & "Right click on item for details or to reset it" & vbCrLf & vbCrLf & mStatus, MsgBoxStyle.OkOnly)
             e.Cancel = True
         End If
