@@ -836,7 +836,7 @@ Public Class MenuStyle
     Private WithEvents epTitleMenuFrame As epHeading
     Private WithEvents epMenuPageFrameSize As epNumeric
     Private WithEvents epMenuPageFramePercent As epBoolean
-    Private epMenuPageFrameScrolling As epStringList
+    Private WithEvents epMenuPageFrameScrolling As epStringList
 
     Private WithEvents epFrameKeyWords As epString
     Private WithEvents epFrameDescription As epString
@@ -1371,6 +1371,13 @@ Public Class MenuStyle
             mMenuPageFrameSize.Value = epMenuPageFrameSize.Value(mMenuPageFrameSize)
         End If
         epMenuPageFrameSize.EndTransaction(False)
+    End Sub
+
+    Private Sub epMenuPageFrameScrolling_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles epMenuPageFrameScrolling.Validated
+        If epMenuPageFrameScrolling.HasChanged Then
+            mMenuPageFrameScrolling.Value = epMenuPageFrameScrolling.Value(mMenuPageFrameScrolling)
+        End If
+        epMenuPageFrameScrolling.EndTransaction(False)
     End Sub
 
     Private Sub epMenuPageDateStamp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles epMenuPageDateStamp.Validated
