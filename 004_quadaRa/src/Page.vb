@@ -330,8 +330,10 @@ Partial Public Class epString
         If Not mMultiLine Then
             'Remove all CR and LF characters from single line strings,
             'replacing them with blanks (not required for validation in Access).
-            mTextBoxRight.Text = Replace(mTextBoxRight.Text, Chr(13), " ")
-            mTextBoxRight.Text = Replace(mTextBoxRight.Text, Chr(10), " ")
+            ' String.Replace, as VB's Replace gives Nothing for empty text, which Mono's Text setter
+            ' takes as a change, raising TextChanged again without end.
+            mTextBoxRight.Text = mTextBoxRight.Text.Replace(Chr(13), " ")
+            mTextBoxRight.Text = mTextBoxRight.Text.Replace(Chr(10), " ")
         End If
 
         'Reset the selection start.

@@ -92,8 +92,10 @@ Public Class epDirectory
         Dim S As String = ""
         Dim i As Integer = mTextBoxRight.SelectionStart
         If i < 0 Then i = 0
-        mTextBoxRight.Text = Replace(mTextBoxRight.Text, "/", "\")
-        mTextBoxRight.Text = Replace(mTextBoxRight.Text, "\\", "\")
+        ' String.Replace, as VB's Replace gives Nothing for empty text, which Mono's Text setter
+        ' takes as a change, raising TextChanged again without end.
+        mTextBoxRight.Text = mTextBoxRight.Text.Replace("/", "\")
+        mTextBoxRight.Text = mTextBoxRight.Text.Replace("\\", "\")
         mTextBoxRight.SelectionStart = i
         V.Value = mTextBoxRight.Text
         ' An empty path counts as valid; any other path that dtDirectory reports as not existing

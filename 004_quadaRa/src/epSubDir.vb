@@ -130,8 +130,10 @@ Public Class epSubDir
 
         ' Forward slashes become backslashes, then doubled backslashes are collapsed in one pass.
         ' For example, "docs/img//x" becomes "docs\img\\x" and then "docs\img\x".
-        mTextBoxRight.Text = Replace(mTextBoxRight.Text, "/", "\")
-        mTextBoxRight.Text = Replace(mTextBoxRight.Text, "\\", "\")
+        ' String.Replace, as VB's Replace gives Nothing for empty text, which Mono's Text setter
+        ' takes as a change, raising TextChanged again without end.
+        mTextBoxRight.Text = mTextBoxRight.Text.Replace("/", "\")
+        mTextBoxRight.Text = mTextBoxRight.Text.Replace("\\", "\")
         mTextBoxRight.SelectionStart = Start
 
         Dim Status As String
