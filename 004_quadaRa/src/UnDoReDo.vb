@@ -407,6 +407,9 @@ Public Class UnDoReDo
             NoUnDos = epNoUnDos(mNoUnDos)
         End If
         epNoUnDos.EndTransaction(True)
+        ' EndTransaction(True) leaves the flag set; it is cleared so that closing, which validates
+        ' every panel again under Mono, does not apply the count a second time.
+        epNoUnDos.HasChanged = False
         If b Then
             epNoUnDos.FindForm.Close()
         End If
