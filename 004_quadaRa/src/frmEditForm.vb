@@ -1,8 +1,8 @@
 Public Class frmEditForm
 
     ''' <summary>
-    ''' Restores the saved size and position under the key "apiEditForm" plus Usage, which is the
-    ''' same key Closing saves to. The navigation toolbar starts hidden, and drag-over scrolling
+    ''' Keeps Usage for the key "apiEditForm" plus Usage, under which Load restores and Closing
+    ''' saves the size and position. The navigation toolbar starts hidden, and drag-over scrolling
     ''' starts enabled.
     ''' </summary>
     Public Sub New(ByVal PageTitle As String, ByVal Usage As String)
@@ -21,8 +21,6 @@ Public Class frmEditForm
         Me.ShowInTaskbar = False
 
         mUsage = Usage
-
-        Config.GetFormPosition(Me, "apiEditForm" & mUsage)
 
         Me.ToolBar1.Visible = False
         Me.AllowDrop = True
@@ -44,8 +42,6 @@ Public Class frmEditForm
         Me.ShowInTaskbar = False
 
         mUsage = Usage
-
-        Config.GetFormPosition(Me, "apiEditForm" & mUsage)
 
         Me.ToolBar1.Visible = False
         Me.AllowDrop = AllowDrop
@@ -96,6 +92,9 @@ Public Class frmEditForm
 
     Private Sub frmEditForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        ' Restored here rather than in New, after the form's auto-scaling has run, so Mono does
+        ' not scale the saved size again on every opening.
+        Config.GetFormPosition(Me, "apiEditForm" & mUsage)
 
         ' The Help button shows only when HelpFile is set and not empty; Nothing is checked first
         ' so the comparison is not reached.
@@ -125,7 +124,9 @@ Public Class frmEditForm
     End Sub
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        Help.ShowHelp(Me, mHelpFile, HelpNavigator.Topic)
+        ' The two-argument form hands the page to Mono's help viewer (MONO_HELP_VIEWER); with a
+        ' navigator Mono does nothing.
+        Help.ShowHelp(Me, mHelpFile)
     End Sub
 
 
