@@ -13,18 +13,6 @@ Imports quadaRa
 Public Class DialogTests
     Inherits ProgramSetup
 
-    Shared Sub New()
-        ' The program's folder (AppPath) is this test's folder, where the build copies the
-        ' program's resources\ and images\ (not the shadow copy the assembly is loaded from).
-        Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory
-        Dim Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Static
-        GetType(Functions.File).GetField("mDir", Flags).SetValue(Nothing, Dir)
-        GetType(Functions.File).GetField("m_ResourcesDir", Flags).SetValue(Nothing, Dir & "\resources")
-        ' The lines the program logs are kept in the log's queue, as LogFile.Initialise starts it.
-        Dim Records As FieldInfo = GetType(LogFile).GetField("Records", Flags)
-        If Records.GetValue(Nothing) Is Nothing Then Records.SetValue(Nothing, New Collection)
-    End Sub
-
     ''' <summary>
     ''' Shows the dialog modally. One timer runs Act and closes the dialog; another presses OK on
     ''' every message box (Mono does not tick a timer while its own tick runs). Returns the number

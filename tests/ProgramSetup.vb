@@ -1,3 +1,6 @@
+' The program's windows and shared settings are one set: the tests run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Tests that reach the program's own services derive from this: the program's name is set and
 ''' the log started as Startup.Main does, so ProgServices shows no message box. The program's
@@ -13,9 +16,9 @@ Public MustInherit Class ProgramSetup
         quadaRa.ProgServices.Start()
         quadaRa.ProgServices.ProgramName = "Menu Designer"
         quadaRa.ProgServices.ProgramVersion = "3.2"
-        quadaRa.LogFile.Initialise()
-        ' As Startup.Main closes the log after its form: the log's thread ends before the run does.
-        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() quadaRa.LogFile.Close()
+        ' The lines the program logs are kept in the log's queue, as LogFile.Initialise starts it;
+        ' its writing thread is not started, so nothing outlives the run.
+        GetType(quadaRa.LogFile).GetField("Records", Flags).SetValue(Nothing, New Collection)
     End Sub
 
     ''' <summary>A new empty folder under the system's temporary folder.</summary>
