@@ -59,8 +59,10 @@ Namespace IO
                 Return mFile.Value
             End Get
             Set(ByVal Value As String)
-                ' Assigning the same name again does nothing, so listeners only hear real changes
-                ' and mFileOK is not recomputed.
+                ' Names are kept with backslashes, as the rest of the program reads them. Assigning
+                ' the same name again does nothing, so listeners only hear real changes and mFileOK
+                ' is not recomputed.
+                If Value <> "" Then Value = URL.ConvertForwardSlash(Value)
                 If mFile.Value <> Value Then
                     mFile.Value = Value
                     mFileOK = mFile.Exists
