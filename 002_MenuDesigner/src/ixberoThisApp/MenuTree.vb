@@ -615,6 +615,7 @@ Namespace ixberoThisApp
                 mPageNo = mPageNo + 1
                 NewNode.EnsureVisible()
                 NewNode.SetNodes()
+                quadaRa.ProgServices.EndTransaction("Add Page", "")
                 AddPage = NewNode
             End If
 
