@@ -1056,7 +1056,7 @@ Namespace ixberoThisApp
                     If Mid(FileItem, 1, 6) = "file:\" Then
                         FileItem = Mid(FileItem, 6)
                     End If
-                    Do While Mid(FileItem, 1, 1) = "\"
+                    Do While Mid(FileItem, 1, 2) = "\\"
                         FileItem = Mid(FileItem, 2)
                     Loop
                     F = False
