@@ -488,8 +488,8 @@ Partial Public Class frmMain
         ' Look for a Menu node drag Drop
         If e.Data.GetDataPresent(DataFormats.CommaSeparatedValue) Then
             ' Drag processing here
-            MenuTree.DragMenuNode(dragNode, (e.KeyState = 8))
-            ' if key pressed then copy
+            MenuTree.DragMenuNode(dragNode, (Control.ModifierKeys = Keys.Control))
+            ' if key pressed then copy (Mono leaves KeyState empty at the drop)
         Else
             ' Look for a Windows List node drag drop
             Dim filePaths As Array
