@@ -343,6 +343,7 @@ Partial Public Class frmMain
     ' The indicator takes its starting value from the menu check just set.
     ' MenuToolsPreference_Click updates it whenever preferences are edited.
     mConfirmDelete = New quadaRa.OnOffIndicator("ConfirmDelete", MenuToolsConfirmDelete.Checked)
+    mConfirmDelete.Value = MenuToolsConfirmDelete.Checked
 
     LoadStartFile()
 
