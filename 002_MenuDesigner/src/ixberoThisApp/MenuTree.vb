@@ -615,6 +615,7 @@ Namespace ixberoThisApp
                 mPageNo = mPageNo + 1
                 NewNode.EnsureVisible()
                 NewNode.SetNodes()
+                quadaRa.ProgServices.EndTransaction("Add Page", "")
                 AddPage = NewNode
             End If
 
@@ -1055,7 +1056,7 @@ Namespace ixberoThisApp
                     If Mid(FileItem, 1, 6) = "file:\" Then
                         FileItem = Mid(FileItem, 6)
                     End If
-                    Do While Mid(FileItem, 1, 1) = "\"
+                    Do While Mid(FileItem, 1, 2) = "\\"
                         FileItem = Mid(FileItem, 2)
                     Loop
                     F = False
