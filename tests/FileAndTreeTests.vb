@@ -12,19 +12,6 @@ Public Class FileAndTreeTests
     Inherits ProgramSetup
 
     ''' <summary>
-    ''' The program's folder (AppPath) is this test's folder, where the build copies the program's
-    ''' data files; the lines the program logs are kept in the log's queue.
-    ''' </summary>
-    Shared Sub New()
-        Dim Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Static
-        Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
-        GetType(quadaRa.Functions.File).GetField("mDir", Flags).SetValue(Nothing, Dir)
-        GetType(quadaRa.Functions.File).GetField("m_ResourcesDir", Flags).SetValue(Nothing, Dir & "\resources")
-        Dim Records As FieldInfo = GetType(quadaRa.LogFile).GetField("Records", Flags)
-        If Records.GetValue(Nothing) Is Nothing Then Records.SetValue(Nothing, New Collection)
-    End Sub
-
-    ''' <summary>
     ''' Answers each modal window the program opens as a user would (Cancel, No, Close or OK) and
     ''' counts them; the tip of the day is closed without being counted.
     ''' </summary>

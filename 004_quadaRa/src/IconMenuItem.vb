@@ -143,15 +143,6 @@ Public Class IconMenuItem
      ' ***********************************************************************
 
      '
-     ' A merged menu holds clones of its items: they must draw themselves as the original does.
-     '
-     Public Overrides Function CloneMenu() As MenuItem
-         Dim Item As New IconMenuItem(0, "", m_icon, m_font, Nothing, 0)
-         Item.CloneMenu(Me)
-         Return Item
-     End Function
-
-     '
      ' Method override.
      '
      Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)

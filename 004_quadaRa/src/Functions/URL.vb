@@ -158,6 +158,7 @@ Public Class URL
 
         ' relative dir
         If InStr(1, Base, ":", CompareMethod.Text) <= 0 _
+            AndAlso Left(Base, 1) <> "\" AndAlso Left(Base, 1) <> "/" _
             AndAlso Trim(Filename) <> "" Then
 
             ' Base is ByRef, so the caller's copy also receives backslashes here.
