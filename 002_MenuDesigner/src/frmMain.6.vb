@@ -136,8 +136,9 @@ Partial Public Class frmMain
 
 #Region "Menu Process - Help"
     Private Sub MenuHelpContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHelpContents.Click
-        ' Opens the help file named by m_HelpFileName, using the topic navigator.
-        Help.ShowHelp(Me, m_HelpFileName, HelpNavigator.Topic)
+        ' Opens the help file named by m_HelpFileName. Mono hands this form of ShowHelp to its help
+        ' viewer (MONO_HELP_VIEWER); the form with a HelpNavigator does nothing there.
+        Help.ShowHelp(Me, m_HelpFileName)
     End Sub
     Private Sub MenuHelpRegistration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHelpRegistration.Click
         ' After the registration dialog the commands are set again, because SetCommands applies
