@@ -125,7 +125,7 @@ Public Class frmEditForm
     End Sub
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        Help.ShowHelp(Me, mHelpFile, HelpNavigator.Topic)
+        Help.ShowHelp(Me, mHelpFile)
     End Sub
 
 
