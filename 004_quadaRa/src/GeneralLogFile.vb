@@ -171,10 +171,10 @@ Friend Sub StartLogFile()
     End Try
 End Sub
 ''' <summary>
-''' Shows the current log text in a read-only, non-wrapping, scrollable text box inside a modal
+''' Shows the given log text in a read-only, non-wrapping, scrollable text box inside a modal
 ''' form kept on top.
 ''' </summary>
-Friend Sub ViewLogFile()
+Friend Sub ViewLogFile(ByVal Text As String)
     Dim dlog As frmEditForm
     Dim t As TextBox
     dlog = New frmEditForm(mLogName & " log file", "appLog", False)
@@ -187,7 +187,7 @@ Friend Sub ViewLogFile()
     t.ScrollBars = ScrollBars.Both
     t.WordWrap = False
     t.ReadOnly = True
-    t.Text = GetLogFileText()
+    t.Text = Text
     t.SelectionLength = 0
     t.SelectionStart = 1
     dlog.TopMost = True

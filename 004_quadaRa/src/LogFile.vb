@@ -41,6 +41,7 @@ Public Class LogFile
 	Private Shared mClose As Boolean
 	Private Shared mLog As GeneralLogFile
 	Private Shared mLogName As String
+	Private Shared mViewText As String
 	Private Shared mDebug As Boolean ' Start with DEBUG set off
 	''' <summary>
 	''' Set only when the stored startup setting is "force". It makes the writer stop and restart
@@ -185,11 +186,16 @@ Public Class LogFile
 	End Function
 
 	''' <summary>
-	''' Only records the request. The writer thread opens the view on its next pass, within about
-	''' 100 ms.
+	''' Records the request and waits until the writer thread, which owns the file, has read the
+	''' text on its next pass, within about 100 ms. The view then opens on the caller's thread, as
+	''' a form shown from the writer thread hangs under Mono.
 	''' </summary>
 	Public Shared Sub ViewLogFile()
 		mUserAction = UserAction.ViewLogFile
+		While mUserAction = UserAction.ViewLogFile
+			Thread.Sleep(100)
+		End While
+		mLog.ViewLogFile(mViewText)
 	End Sub
 
 	''' <summary>
@@ -252,7 +258,7 @@ Public Class LogFile
 						mLog.Close()
 						Exit While
 					Case UserAction.ViewLogFile
-						mLog.ViewLogFile()
+						mViewText = mLog.GetLogFileText()
 						mUserAction = UserAction.Idle
 				End Select
 				Thread.Sleep(100)
