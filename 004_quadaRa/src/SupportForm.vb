@@ -77,9 +77,9 @@ Partial Public Class SupportForm
         LinkLabel1.Links(LinkLabel1.Links.IndexOf(e.Link)).Visited = True
         Dim p As New Process
         Cursor.Current = Cursors.WaitCursor
-        ' Starting a mailto URI hands it to the shell, which opens the user's default mail client
-        ' with the subject and body filled in.
-        Process.Start(e.Link.LinkData.ToString())
+        ' The mailto URI is handed to the desktop's xdg-open, which opens the user's default mail
+        ' client with the subject and body filled in.
+        Process.Start("xdg-open", """" & e.Link.LinkData.ToString() & """")
         Cursor.Current = Cursors.Default
     End Sub
 
