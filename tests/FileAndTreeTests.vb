@@ -320,4 +320,24 @@ Public Class FileAndTreeTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' File > Generate writes the menu page from the style's template, with a script line for
+    ''' every node of the tree.
+    ''' </summary>
+    <Fact>
+    Public Sub GenerateWritesTheTreeIntoTheMenuPage()
+        Dim Site As String = SampleSite()
+        Using Boxes As New BoxCloser, Main As New frmMain(Site & "/MENU.html")
+            Main.Show()
+            Dim Tree As MenuTree = TreeOf(Main)
+            Click(Main, "File", "Generate Menu Files")
+            Dim Page As String = System.IO.File.ReadAllText(Tree.MenuProperties.WebDirectory & Tree.MenuProperties.GenMenuFileName)
+            Assert.Contains("treeData.add(new RootNode(", Page)
+            Assert.Contains("""Menu Style""", Page)
+            Assert.Contains("indexmenustyle.htm", Page)
+            Assert.DoesNotContain("#STATUS BAR TEXT", Page)
+            Click(Main, "File", "Close")
+        End Using
+    End Sub
+
 End Class
