@@ -314,7 +314,7 @@ Public Class CSV
     While Not Done
       If Quoted Then
         p = InStr(1, line, Delimiter, CompareMethod.Text)
-        If p = 0 Then
+        While p = 0
           ' we are still reading the line
           Dim e As New CSVItemSpansLineArg
           RaiseEvent ItemSpansLine(e)
@@ -333,7 +333,7 @@ Public Class CSV
             p = Len(line) + 1
           End If
           e = Nothing
-        End If
+        End While
         ' A quote as the very last character closes the item and ends the line.
         If p = Len(line) Then
           w = w & Mid$(line, 1, p - 1)
