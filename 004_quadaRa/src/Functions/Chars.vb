@@ -49,7 +49,7 @@ Public Class Chars
         While Result <> ""
             firstChar = Mid(Result, Len(Result), 1)
             Select Case firstChar
-                Case Chr(13), Chr(10), Chr(9)
+                Case Chr(13), Chr(10), Chr(9), Chr(32)
                     Result = Mid(Result, 1, Len(Result) - 1)
                 Case Else
                     Exit While
