@@ -6,10 +6,9 @@ Imports System.Runtime.InteropServices
 Public Class LeftRight
 
 	''' <summary>
-	''' Pads a 100-space buffer. Insert lengthens the buffer rather than overwriting it, so the
-	''' right text lands at column 100 minus its length in the already longer buffer, and only the
-	''' first len characters are returned. Example: "AB", "CD", len 10 gives "AB" followed by 8
-	''' spaces.
+	''' Pads a 100-space buffer. The left text goes in front and the right text is inserted so that
+	''' it ends at column len, and only the first len characters are returned. Example: "AB", "CD",
+	''' len 10 gives "AB", 6 spaces and "CD".
 	''' </summary>
 	Public Shared Function getLeftRight(ByVal LeftText As String, ByVal RightText As String, ByVal len As Short) As String
 
@@ -24,13 +23,13 @@ Public Class LeftRight
 		End If
 		inlen = CType(RightText.Length, Short)
 		If inlen > 0 Then
-			buffer = buffer.Insert(buflen - inlen, RightText)
+			buffer = buffer.Insert(len - inlen, RightText)
 		End If
 		buffer = buffer.Substring(0, len)
 		getLeftRight = buffer
 	End Function
 
-	Public Shared Sub SplitText(ByVal Text As String, ByVal Line1 As String, ByVal Line2 As String)
+	Public Shared Sub SplitText(ByVal Text As String, ByRef Line1 As String, ByRef Line2 As String)
 		'**********************************************************************
 		' Purpose : To split 1 line in to 2 Line1 is either the whole line or
 		' the stirng upto a space Line2 is the balance
@@ -51,7 +50,7 @@ Public Class LeftRight
 		Dim p As Short = CShort(l * 0.75)
 		' Text of 75 characters or fewer stays whole in Line1.
 		If l <= 75 Then Exit Sub
-		Do While p >= 0
+		Do While p > 0
 			' Is this a space
 			If Mid(Line1, p, 1) = " " Then
 				' setup the line to split at p
