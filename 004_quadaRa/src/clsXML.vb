@@ -33,8 +33,7 @@ Public Class XMLValidator
 
             mDoc = New XmlDocument()
             mReader = New XmlValidatingReader(New XmlTextReader(FileName))
-            ' With no resolver, external references in the file are not fetched.
-            mReader.XmlResolver = Nothing
+            ' Under Mono a validating reader without a resolver applies no schema, so it keeps one.
             mReader.ValidationType = ValidationType.Schema
             mReader.Schemas.Add(Schemas)
             mDoc.Load(mReader)
