@@ -29,7 +29,7 @@ Public Class epDate
         mDateTimeRight.Height = PanelHeight
         PanelHeight = mDateTimeRight.Height
         SetToolTipText()
-        AddHandler mDateTimeRight.TextChanged, AddressOf mTextBoxRight_TextChanged
+        AddHandler mDateTimeRight.ValueChanged, AddressOf mTextBoxRight_TextChanged
         ResumeLayout(False)
 
     End Sub

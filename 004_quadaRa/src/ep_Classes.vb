@@ -282,7 +282,7 @@ Public Class epTime
 		' actually took.
 		PanelHeight = mDateTimeRight.Height
 		SetToolTipText()
-		AddHandler mDateTimeRight.TextChanged, AddressOf mTextBoxRight_TextChanged
+		AddHandler mDateTimeRight.ValueChanged, AddressOf mTextBoxRight_TextChanged
 		ResumeLayout(False)
 	End Sub
 
