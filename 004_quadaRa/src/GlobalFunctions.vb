@@ -668,11 +668,12 @@ Public Class dtFont
             Dim size As Single = 10
 
             Value = Trim(Value)
-            pos = InStr(Value, " ")
+            pos = InStrRev(Value, " ", Math.Max(InStrRev(Value, "pt"), 1))
             ' With no space or no "pt" the setter leaves the current font unchanged.
             If pos = 0 Then Exit Property
-            ' The family name is everything before the first space; for "Arial 10pt bold" it is
-            ' "Arial", the rest "10pt bold" is cut at "pt", and "10" becomes the size.
+            ' The family name is everything before the space ahead of the last "pt"; for
+            ' "Times New Roman 10pt bold" it is "Times New Roman", the rest "10pt bold" is cut at
+            ' "pt", and "10" becomes the size.
             fontName = Mid(Value, 1, pos - 1)
             Value = Mid(Value, pos + 1)
             pos = InStr(Value, "pt")
