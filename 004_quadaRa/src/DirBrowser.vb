@@ -55,11 +55,13 @@ Public Class DirBrowser
   Public Shadows Function ShowDialog() As DialogResult
     fb.Description = _description
     fb.StartLocation = FolderNameEditor.FolderBrowserFolder.MyComputer
-    Dim r As DialogResult = fb.ShowDialog()
+    ' Mono's FolderBrowser cannot show itself, so the standard folder dialog shows its settings.
+    Dim Dlg As New FolderBrowserDialog With {.Description = fb.Description, .RootFolder = Environment.SpecialFolder.MyComputer}
+    Dim r As DialogResult = Dlg.ShowDialog()
     ' ReturnPath is cleared on any result but OK, so a path from an earlier pick never outlives a
     ' cancel.
     If r = DialogResult.OK Then
-      _returnPath = fb.DirectoryPath
+      _returnPath = Dlg.SelectedPath
     Else
       _returnPath = String.Empty
     End If
