@@ -4,20 +4,6 @@ Imports System.IO
 ''' <summary>The library's calls that no screen of Menu Designer opens, driven as a caller drives them.</summary>
 Public Class LibraryTests
     Inherits ProgramSetup
-    Implements IClassFixture(Of LibraryTests.Log)
-
-    ''' <summary>The log the library writes to: started as the program starts it, closed at the end.</summary>
-    Public Class Log
-        Inherits ProgramSetup
-        Implements IDisposable
-        Private Started As Boolean = LogFile.Filename().StartsWith("Error")
-        Sub New()
-            If Started Then LogFile.Initialise("tests")
-        End Sub
-        Sub Dispose() Implements IDisposable.Dispose
-            If Started Then LogFile.Close()
-        End Sub
-    End Class
 
     ''' <summary>
     ''' Answers the modal boxes the code opens as a user would: the top one goes to the next step,
