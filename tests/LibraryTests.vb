@@ -147,7 +147,10 @@ Public Class LibraryTests
         Dim Out As New Xml.XmlDocument
         Out.AppendChild(Out.CreateElement("root"))
         C.WriteXML(Out, Out.DocumentElement)
-        Assert.Equal(2, Out.SelectNodes("/root/ListOfXMLItems/File").Count)
+        Dim Back As New dtXMLCollection
+        Back.ReadXML(Out.DocumentElement.FirstChild)
+        Assert.Equal(2, Back.Count)
+        Assert.Equal("b.htm", CType(Back.Item(2), dtFile).Value)
         C.Clear()
         Assert.Equal(0, C.Count)
     End Sub

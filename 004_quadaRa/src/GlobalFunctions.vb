@@ -607,12 +607,8 @@ Public Class dtFile
         End If
     End Sub
     Public Sub WriteXML(ByVal doc As System.Xml.XmlDocument, ByVal owner As System.Xml.XmlElement) Implements iXMLItem.WriteXML
-        Dim i As System.Xml.XmlElement
-        ' A new element named ElementName is appended to owner, and the path is then handed to
-        ' AddOptionalItem with that new element as its parent.
-        i = doc.CreateElement(ElementName)
-        owner.AppendChild(i)
-        selvoVia.AddOptionalItem(ElementName, ToString, doc, i)
+        ' An element named ElementName holding the path is appended to owner, as ReadXML reads it.
+        selvoVia.AddOptionalItem(ElementName, ToString, doc, owner)
     End Sub
 
 End Class

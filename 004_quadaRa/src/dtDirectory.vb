@@ -93,12 +93,8 @@ Public Class dtDirectory
   End Sub
 
   Public Sub WriteXML(ByVal doc As System.Xml.XmlDocument, ByVal owner As System.Xml.XmlElement) Implements iXMLItem.WriteXML
-    Dim myElement As XmlElement
-    myElement = doc.CreateElement(ElementName)
-    owner.AppendChild(myElement)
-    ' The value goes inside a child of the same name, so the output nests one ElementName element
-    ' in another.
-    AddOptionalItem(ElementName, ToString, doc, myElement)
+    ' An element named ElementName holding the path is appended to owner, as ReadXML reads it.
+    AddOptionalItem(ElementName, ToString, doc, owner)
   End Sub
 
   ''' <summary>
