@@ -987,15 +987,10 @@ Partial Public Class HTMLParser
             End If
 
             ' A value follows an '=', quoted or running to the next blank.
-            i = j
-            While Mid(mStr, i, 1) = " "
-                i += 1
-            End While
+            ' The closing '>' is never blank, so a non-blank is always found.
+            i = FindNextNonBlank(mStr, j, Len(mStr))
             If Mid(mStr, i, 1) = "=" Then
-                i += 1
-                While Mid(mStr, i, 1) = " "
-                    i += 1
-                End While
+                i = FindNextNonBlank(mStr, i + 1, Len(mStr))
                 Quote = Mid(mStr, i, 1)
                 If Quote = Chr(34) Or Quote = "'" Then
                     i += 1
