@@ -18,6 +18,8 @@ Public Class FileAndTreeTests
     Private Class BoxCloser
         Inherits System.Windows.Forms.Timer
         Public Shown As New List(Of String)
+        ''' <summary>The new-menu wizard's entries (name, value, ...), or a name for a save dialog.</summary>
+        Public Wizard() As Object, SaveAs As String
         Public Sub New()
             Interval = 100
             Start()
@@ -26,7 +28,23 @@ Public Class FileAndTreeTests
             For Each F As Form In Application.OpenForms
                 If F.Modal Then
                     If Not TypeOf F Is quadaRa.TipOfTheDay Then Shown.Add(F.Text)
-                    For Each Answer As String In New String() {"Cancel", "No", "Close", "OK"}
+                    If F.GetType.Name = "NewWizard" AndAlso Wizard IsNot Nothing Then
+                        For i As Integer = 0 To Wizard.Length - 1 Step 2
+                            F.GetType.GetProperty(Wizard(i), BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(F, Wizard(i + 1), Nothing)
+                        Next
+                        Wizard = Nothing
+                        Dim NextButton As Button = F.Controls.OfType(Of Button).First(Function(B) B.Text = "Next >")
+                        For i As Integer = 1 To 8
+                            NextButton.PerformClick()
+                        Next
+                    End If
+                    If SaveAs IsNot Nothing AndAlso F.Controls.OfType(Of ComboBox).Any Then
+                        F.Controls.OfType(Of ComboBox).First(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = SaveAs
+                        SaveAs = Nothing
+                        F.Controls.OfType(Of Button).First(Function(B) B.Text.Replace("&", "") = "Save").PerformClick()
+                        Return
+                    End If
+                    For Each Answer As String In New String() {"Cancel", "No", "Close", "OK", "Finish"}
                         For Each C As Control In F.Controls
                             If TypeOf C Is Button AndAlso C.Text = Answer Then
                                 CType(C, Button).PerformClick()
@@ -151,6 +169,76 @@ Public Class FileAndTreeTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A new design from the wizard keeps its banner; once saved under a name it is listed as
+    ''' recent. Cancel at the warning for a name outside the web site leaves the file, the name and
+    ''' the unsaved state as they were.
+    ''' </summary>
+    <Fact>
+    Public Sub NewDesignIsSavedWithItsBannerAndListedAsRecent()
+        Dim Site As String = SampleSite()
+        Dim File As String = Site.Replace("/", "\") & "\NEW.html"
+        System.IO.Directory.CreateDirectory(Site & "/images")
+        Using Boxes As New BoxCloser, Main As New frmMain()
+            Main.Show()
+            Boxes.Wizard = New Object() {"WebSite", Site.Replace("/", "\") & "\", "ImageDir", "images", "GenFileName", "index.html", _
+                "Banner", True, "BannerPage", "news.html", "MainPage", "about.html"}
+            Click(Main, "File", "New...")
+            Dim Tree As MenuTree = TreeOf(Main)
+            Assert.True(Tree.HasBanner)
+            Boxes.SaveAs = Site & "/NEW.html"
+            Click(Main, "File", "Save")
+            Assert.Equal(File, Tree.FileName)
+            Assert.True(Main.Menu.MenuItems(0).MenuItems.Cast(Of MenuItem).Any(Function(I) I.Visible AndAlso I.Text = File))
+            Dim Saved As Date = System.IO.File.GetLastWriteTimeUtc(File)
+
+            Tree.MenuProperties.StatusBar = "Changed"
+            quadaRa.ProgServices.HasChanged()
+            Boxes.SaveAs = NewFolder() & "/OUT.html"
+            Dim Count As Integer = Boxes.Shown.Count
+            Click(Main, "File", "Save As...")
+            Tree.MenuProperties.WebDirectory = NewFolder()
+            Click(Main, "File", "Save")
+            Assert.Equal(Count + 3, Boxes.Shown.Count) ' the save dialog and a warning for each save
+            Assert.Equal(File, Tree.FileName)
+            Assert.True(quadaRa.ProgServices.HasItChanged())
+            Assert.Equal(Saved, System.IO.File.GetLastWriteTimeUtc(File))
+            Click(Main, "File", "Close")
+        End Using
+    End Sub
+
+    Private Shared Function Editor(ByVal Parent As Control, ByVal Label As String) As quadaRa.epPanel
+        For Each C As Control In Parent.Controls
+            If TypeOf C Is quadaRa.epPanel AndAlso CType(C, quadaRa.epPanel).LabelText = Label Then Return CType(C, quadaRa.epPanel)
+            Editor = Editor(C, Label)
+            If Editor IsNot Nothing Then Return Editor
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Edit > Cut, Copy and Paste act on the selected text of the focused property field.</summary>
+    <Fact>
+    Public Sub EditMenuCutsCopiesAndPastesTheFocusedField()
+        Using Boxes As New BoxCloser, Main As New frmMain()
+            Main.Show()
+            Click(Main, "File", "Open Sample")
+            Dim Props As Form = Main.MdiChildren.First(Function(F) TypeOf F Is frmProperties)
+            Props.Activate()
+            Dim Field As TextBoxBase = Editor(Props, "No of backup copies").PanelRight.Controls.OfType(Of TextBoxBase).First
+            Dim Value As String = Field.Text
+            Field.Focus()
+            Field.SelectAll()
+            Clipboard.SetText("x")
+            Click(Main, "Edit", "Copy")
+            Assert.Equal(Value, Clipboard.GetText())
+            Click(Main, "Edit", "Cut")
+            Assert.Equal("", Field.Text)
+            Click(Main, "Edit", "Paste")
+            Assert.Equal(Value, Field.Text)
+            Click(Main, "File", "Close")
+        End Using
+    End Sub
+
     <Fact>
     Public Sub OpenSampleShowsTheShippedDesign()
         Using Boxes As New BoxCloser, Main As New frmMain()
@@ -172,6 +260,7 @@ Public Class FileAndTreeTests
             Main.Show()
             Assert.Null(TreeOf(Main))
             Assert.Equal(1, Boxes.Shown.Count)
+            Assert.DoesNotContain(Main.Menu.MenuItems(0).MenuItems.Cast(Of MenuItem), Function(I) I.Visible AndAlso I.Text.EndsWith("about.html"))
         End Using
     End Sub
 

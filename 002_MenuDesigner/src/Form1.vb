@@ -259,9 +259,21 @@ Partial Public Class frmMain : Inherits System.Windows.Forms.Form
         If MDTreeDesign.WindowState = FormWindowState.Normal Then
             MDTreeDesign.WindowState = FormWindowState.Minimized
         Else
-            MDTreeDesign.Activate()
-            MDTreeDesign.WindowState = FormWindowState.Normal
+            RestoreWindow(MDTreeDesign)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Activates the window and restores it to Normal. Mono keeps a minimized child at its icon
+    ''' size until its bounds are set; while minimized it still reports the place it left, so that
+    ''' place is given back.
+    ''' </summary>
+    Private Sub RestoreWindow(ByVal Child As Form)
+        Dim Place As Rectangle = Child.Bounds
+        Dim Minimized As Boolean = (Child.WindowState = FormWindowState.Minimized)
+        Child.Activate()
+        Child.WindowState = FormWindowState.Normal
+        If Minimized Then Child.Bounds = Place
     End Sub
 
     Private Sub MenuWindowWeb_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuWindowWeb.Click
@@ -269,8 +281,7 @@ Partial Public Class frmMain : Inherits System.Windows.Forms.Form
         If MDWebSite.WindowState = FormWindowState.Normal Then
             MDWebSite.WindowState = FormWindowState.Minimized
         Else
-            MDWebSite.Activate()
-            MDWebSite.WindowState = FormWindowState.Normal
+            RestoreWindow(MDWebSite)
         End If
     End Sub
 
@@ -279,8 +290,7 @@ Partial Public Class frmMain : Inherits System.Windows.Forms.Form
         If MDProperties.WindowState = FormWindowState.Normal Then
             MDProperties.WindowState = FormWindowState.Minimized
         Else
-            MDProperties.Activate()
-            MDProperties.WindowState = FormWindowState.Normal
+            RestoreWindow(MDProperties)
         End If
     End Sub
 
@@ -523,17 +533,22 @@ Partial Public Class frmMain : Inherits System.Windows.Forms.Form
     End Sub
 
     ''' <summary>
-    ''' A non-empty name is added to the recent files, shown in the title and the recent list is
-    ''' rebuilt. An empty name leaves the title without a file name and the recent list unchanged.
+    ''' A non-empty name is shown in the title; an empty name leaves the title without a file name.
     ''' </summary>
     Private Sub MenuTree_FileNameChanged(ByVal NewName As String) Handles MenuTree.FileNameChanged
         If NewName.Length > 0 Then
-            m_recentfiles.AddRecentFile(NewName)
             Me.Text = "Menu Designer 3.2 - " & NewName
-            Me.ResetRecentList()
         Else
             Me.Text = "Menu Designer 3.2 "
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A design once written is added to the recent files and the recent list is rebuilt.
+    ''' </summary>
+    Private Sub MenuTree_FileSaved(ByVal FileName As String) Handles MenuTree.FileSaved
+        m_recentfiles.AddRecentFile(FileName)
+        Me.ResetRecentList()
     End Sub
 #End Region
 

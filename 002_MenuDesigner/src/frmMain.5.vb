@@ -749,7 +749,7 @@ Partial Public Class frmMain
     ' Handlers are attached only after the tree is on the form. Each StartMenu call creates a new
     ' MenuTree, so these are added once per tree.
     AddHandler MenuTree.AfterSelect, AddressOf MenuTree_AfterSelect 'when a tree item is selected
-    AddHandler MenuTree.MouseDown, AddressOf MenuTree_MouseDown
+    AddHandler MenuTree.MouseUp, AddressOf MenuTree_MouseUp
     AddHandler MenuTree.DragDrop, AddressOf MenuTree_DragDrop
     AddHandler MenuTree.DragEnter, AddressOf MenuTree_DragEnter
     AddHandler MenuTree.DragOver, AddressOf MenuTree_DragOver
@@ -884,16 +884,17 @@ Partial Public Class frmMain
   Private Sub MenuFileSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFileSave.Click
 
     ' These file handlers need an open design, because MenuTree is used without a Nothing check.
-    ' After saving, InitialiseTransaction is called with a label for the save.
+    ' After saving, InitialiseTransaction is called with a label for the save; a cancelled save
+    ' leaves the design changed and its transactions as they were.
     MenuTree.MenuSave()
-    InitialiseTransaction("Save")
+    If Not HasItChanged() Then InitialiseTransaction("Save")
     MDProperties.DisplayStatus()
 
   End Sub
   Private Sub MenuFileSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFileSaveAs.Click
 
     MenuTree.MenuSaveAs()
-    InitialiseTransaction("Save As")
+    If Not HasItChanged() Then InitialiseTransaction("Save As")
     MDProperties.DisplayStatus()
 
   End Sub
@@ -908,7 +909,7 @@ Partial Public Class frmMain
     ' Saves, then generates, then calls InitialiseTransaction once for the pair.
     MenuTree.MenuSave()
     MenuTree.MenuGenerate()
-    InitialiseTransaction("Save & Generate")
+    If Not HasItChanged() Then InitialiseTransaction("Save & Generate")
     MDProperties.DisplayStatus()
 
   End Sub
@@ -929,20 +930,31 @@ Partial Public Class frmMain
 
   Private Sub MenuEditCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEditCut.Click
 
-    ' Cut, Copy and Paste each pass the form's currently active control to ClipBoard.
-    ClipBoard.Cut(Me.ActiveControl)
+    ' Cut, Copy and Paste each pass the focused field to ClipBoard.
+    ClipBoard.Cut(FocusedField())
 
   End Sub
   Private Sub MenuEditCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEditCopy.Click
 
-    ClipBoard.Copy(Me.ActiveControl)
+    ClipBoard.Copy(FocusedField())
 
   End Sub
   Private Sub MenuEditPaste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEditPaste.Click
 
-    ClipBoard.Paste(Me.ActiveControl)
+    ClipBoard.Paste(FocusedField())
 
   End Sub
+  ''' <summary>
+  ''' The active control of the active window, followed down to the ep* panel or the plain control
+  ''' that has the focus.
+  ''' </summary>
+  Private Function FocusedField() As Control
+    Dim Field As Control = Me.ActiveControl
+    While Not TypeOf Field Is quadaRa.epPanel AndAlso TypeOf Field Is ContainerControl AndAlso CType(Field, ContainerControl).ActiveControl IsNot Nothing
+      Field = CType(Field, ContainerControl).ActiveControl
+    End While
+    Return Field
+  End Function
 #End Region
 
 End Class

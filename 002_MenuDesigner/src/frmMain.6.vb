@@ -311,14 +311,13 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' The right button is handled on mouse down, so the node under the pointer is selected and its
-    ''' menu shown in one step, without waiting for selection events. Empty space gives Nothing from
-    ''' GetNodeAt, and then no menu appears.
+    ''' The right button is handled when it is released, so the tree has seen the whole click; the
+    ''' node under the pointer is selected and its menu shown in one step, without waiting for
+    ''' selection events. Empty space gives Nothing from GetNodeAt, and then no menu appears.
     ''' </summary>
-    Private Sub MenuTree_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub MenuTree_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
         If e.Button = MouseButtons.Right Then
-            ' Drag processing here to detect right click as soon as down happens - no intermediate states
             Dim currentNode As ixberoThisApp.MenuNode
 
             currentNode = MenuTree.GetNodeAt(e.X, e.Y)

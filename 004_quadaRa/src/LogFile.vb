@@ -282,7 +282,7 @@ Public Class LogFile
 			Write("Processes")
 			For Each currentModule In System.Diagnostics.Process.GetCurrentProcess.Modules
 				versInfo = currentModule.FileVersionInfo
-				Write("   Ver: " + versInfo.FileVersion.PadRight(15) + " Module: " + currentModule.ModuleName)
+				Write("   Ver: " + If(versInfo.FileVersion, "").PadRight(15) + " Module: " + currentModule.ModuleName)
 			Next
 
 			Write("Threads")

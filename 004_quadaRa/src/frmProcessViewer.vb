@@ -97,7 +97,6 @@ Partial Public Class frmProcessViewer
         Dim pr As Process
         For Each pr In procArray
             Dim lvi As New ListViewItem
-            lvi.Text = pr.ProcessName
 
             ' All placeholders are added before any property is read, so a row always has 20
             ' cells. When a read throws, that cell and all later cells stay empty. For example, if
@@ -110,6 +109,7 @@ Partial Public Class frmProcessViewer
                     lvi.SubItems.Add("")
                 Next
 
+                lvi.Text = pr.ProcessName
                 lvi.SubItems(1).Text = pr.BasePriority.ToString
                 lvi.SubItems(2).Text = pr.Handle.ToString
                 lvi.SubItems(3).Text = pr.HandleCount.ToString
@@ -133,7 +133,7 @@ Partial Public Class frmProcessViewer
             End Try
 
             ' The row is added even when the Try failed part way, so every process at least
-            ' appears by name.
+            ' appears, by name unless it ended before its name was read.
             ListView1.Items.Add(lvi)
         Next
         LVFunctions.SetColWidths(ListView1)

@@ -17,6 +17,7 @@ Namespace ixberoThisApp
         Private WithEvents mMenuDesignFile As quadaRa.IO.FileIO
 
         Public Event FileNameChanged(ByVal NewName As String)
+        Public Event FileSaved(ByVal FileName As String)
 
 
         'Font for treeview - change here to setup global size for Tree
@@ -362,6 +363,7 @@ Namespace ixberoThisApp
             If dialog.Banner Then
                 mStyle.BannerSize = 15
                 mMenuProperties.BannerPage = dialog.BannerPage
+                mMenuProperties.WantBannerPage = True
             Else
                 mStyle.BannerSize = 0
             End If
@@ -489,10 +491,16 @@ Namespace ixberoThisApp
             Dim FileNo As Integer
             Dim E As Exception
 
+            ' A new design is named by Save As, which asks before it changes anything; a named one
+            ' is checked before FileSave moves the file to its backup.
+            If Trim(mMenuDesignFile.FileName) = "" Then
+                MenuSaveAs()
+                Exit Sub
+            End If
+            If Not CheckSaveName() Then Exit Sub
             mMenuDesignFile.UnLock()
             WarningBox()
             If mMenuDesignFile.FileSave("Menu Design", "htm", "html", "*") Then
-                If Not CheckSaveName() Then Exit Sub
                 Try
                     FileNo = FreeFile()
                     FileOpen(FileNo, mMenuDesignFile.FileName, OpenMode.Output)
@@ -504,6 +512,7 @@ Namespace ixberoThisApp
                 MenuWrite(FileNo, mMenuDesignFile.FileName)
                 FileClose(FileNo)
                 mMenuDesignFile.Lock()
+                RaiseEvent FileSaved(mMenuDesignFile.FileName)
             End If
         End Sub
 
@@ -511,11 +520,20 @@ Namespace ixberoThisApp
         Public Sub MenuSaveAs()
             Dim FileNo As Integer
             Dim E As Exception
+            Dim OldName As String = mMenuDesignFile.FileName
+            Dim Changed As Boolean = quadaRa.ProgServices.HasItChanged()
+            Dim Stamp As String = quadaRa.ProgServices.DateStamp
 
             mMenuDesignFile.UnLock()
             WarningBox()
             If mMenuDesignFile.FileSaveAs("Menu Design", "htm", "html", "*") Then
-                If Not CheckSaveName() Then Exit Sub
+                ' Cancel keeps the design's old name and its unsaved state.
+                If Not CheckSaveName() Then
+                    mMenuDesignFile.FileName = OldName
+                    If Changed Then quadaRa.ProgServices.HasChanged()
+                    quadaRa.ProgServices.DateStamp = Stamp
+                    Exit Sub
+                End If
                 Try
                     FileNo = FreeFile()
                     FileOpen(FileNo, mMenuDesignFile.FileName, OpenMode.Output)
@@ -527,6 +545,7 @@ Namespace ixberoThisApp
                 MenuWrite(FileNo, mMenuDesignFile.FileName)
                 FileClose(FileNo)
                 mMenuDesignFile.Lock()
+                RaiseEvent FileSaved(mMenuDesignFile.FileName)
             End If
         End Sub
 

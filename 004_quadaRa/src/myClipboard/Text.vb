@@ -7,7 +7,8 @@ Public Class Text
 
   ''' <summary>
   ''' Cut returns early for a Nothing control without touching the clipboard. It matches the exact
-  ''' runtime type, so a class derived from TextBox or ListView is not handled. Selected text is
+  ''' runtime type of a TextBox or ListView, so a class derived from those is not handled; every
+  ''' ep* editor is handled as an epPanel. Selected text is
   ''' removed from text boxes and panels, but ListView rows are only copied, never removed.
   ''' </summary>
   Public Sub Cut(ByVal cntl As Control)
@@ -20,7 +21,7 @@ Public Class Text
         m_TextString = TB.SelectedText
         TB.SelectedText = ""
       End If
-      If cntl.GetType Is GetType(epPanel) Then
+      If TypeOf cntl Is epPanel Then
         EPanel = CType(cntl, epPanel)
         m_TextString = EPanel.SelectedText
         EPanel.SelectedText = ""
@@ -55,7 +56,7 @@ Public Class Text
         TB = CType(cntl, TextBox)
         m_TextString = TB.SelectedText
       End If
-      If cntl.GetType Is GetType(epPanel) Then
+      If TypeOf cntl Is epPanel Then
         EPanel = CType(cntl, epPanel)
         m_TextString = EPanel.SelectedText
       End If
@@ -90,7 +91,7 @@ Public Class Text
           TB = CType(cntl, TextBox)
           TB.SelectedText = m_TextString
         End If
-        If cntl.GetType Is GetType(epPanel) Then
+        If TypeOf cntl Is epPanel Then
           EPanel = CType(cntl, epPanel)
           EPanel.SelectedText = m_TextString
         End If
