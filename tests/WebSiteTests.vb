@@ -133,6 +133,26 @@ Public Class WebSiteTests
         End Using
     End Sub
 
+    ''' <summary>A page selected before the tree is reloaded (Refresh, a new web directory) or read
+    ''' again (Find URL of a page the site has not) is selected no more: the next view shows the
+    ''' blank page.</summary>
+    <Fact>
+    Public Sub ReloadedTreeKeepsNoRemovedPageSelected()
+        Dim Site As String = NewSite()
+        Using Form As WebSiteForm = NewWindow(Site)
+            Form.Show()
+            Form.ViewSwap(WebTree.DisplayMode.PreView)
+            Dim Browser As AxSHDocVw.AxWebBrowser = Find(Of AxSHDocVw.AxWebBrowser)(Form)
+            For Each Reload As Action In New Action() {Sub() Form.WebSite.Refresh(), Sub() Form.WebSite.DisplaySubDir(Site & "\gone.html"), Sub() Form.Directory = ""}
+                Form.WebSite.DisplaySubDir(Site & "\sub\page.html")
+                Assert.Equal(Site & "\sub\page.html", Browser.Text)
+                Reload()
+                Form.WebSite.Display()
+                Assert.EndsWith("\blank.html", Browser.Text)
+            Next
+        End Using
+    End Sub
+
     ''' <summary>A folder dropped onto the web tree (a Linux file manager gives "/" paths) is
     ''' selected in the tree.</summary>
     <Fact>

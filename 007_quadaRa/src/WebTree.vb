@@ -248,6 +248,7 @@ Partial Public Class WebTree
         LoadSite()
     End Sub
     Private Sub LoadSite()
+        TV.SelectedNode = Nothing
         TV.Nodes.Clear()
 
         Dim TopNode As TreeNode
@@ -371,6 +372,7 @@ Partial Public Class WebTree
         ' Branches not on this node's path are reset to unread and collapsed, so only one path of
         ' the tree is loaded at a time.
         RemoveSubDirs(TopNode, TV.Nodes(0))
+        If Not (TV.SelectedNode Is Nothing) AndAlso TV.SelectedNode.TreeView Is Nothing Then TV.SelectedNode = Nothing
 
         Loc = GetDir(TopNode.FullPath)
 
