@@ -101,19 +101,19 @@ Public Class HelpAndUninstallTests
     End Sub
 
     ''' <summary>
-    ''' Plays the Windows installer's part, which Mono's installutil can't: the context carries
-    ''' assemblypath as a Windows path (Mono's InstallContext keeps a leading "/" in the name), and
-    ''' Uninstall gets the state Install saved. help.con is made from the shipped help pages by
-    ''' Concat.
+    ''' Plays the Windows installer's part, which Mono's installutil can't: the shipped help.con is
+    ''' copied into a program folder, and the context carries assemblypath as a Windows path, set
+    ''' after the context is made, since Mono's InstallContext lowercases the values given to its
+    ''' constructor. Uninstall gets the state Install saved.
     ''' </summary>
     <Fact>
     Public Sub InstallerHelpExpandsHelpAndUninstallRemovesHelpLogAndTips()
         Dim Pages As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "help")
-        Dim Dir As String = NewFolder()
-        quadaRa.Functions.File.Concat("Help", Pages, Dir & "/help.con", New String() {})
+        Dim Dir As String = Directory.CreateDirectory(Path.Combine(NewFolder(), "MenuDesigner")).FullName
+        System.IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "help.con"), Dir & "/help.con")
         Dim Installer As Object = GetType(MenuDesigner.frmMain).Assembly.CreateInstance("MenuDesigner.InstallerHelp")
-        Installer.Context = Activator.CreateInstance(Installer.GetType.GetProperty("Context").PropertyType, _
-            New Object() {Nothing, New String() {"assemblypath=" & Dir.Replace("/", "\") & "\MenuDesigner.exe"}})
+        Installer.Context = Activator.CreateInstance(Installer.GetType.GetProperty("Context").PropertyType)
+        Installer.Context.Parameters("assemblypath") = Dir.Replace("/", "\") & "\MenuDesigner.exe"
         Dim State As New Hashtable
         mAnswer = DialogResult.OK
         Dim t As Timer = Answering()
