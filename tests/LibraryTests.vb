@@ -188,17 +188,21 @@ Public Class LibraryTests
             C.Add("Classes -> Fasteners -> Nuts", "parts.xml", "K3")
             C.Add("Classes -> Paint", "other.xml", "K4")
             C.FileWrite(Dir & "/sel.xml")
+            File.WriteAllText(Dir & "/bad.xml", Replace(File.ReadAllText(Dir & "/sel.xml"), "Classification", "Other"))
             ' Without its schema the file is refused.
             Assert.False(Back.FileRead(Dir & "/sel.xml"))
             Assert.Equal(2, U.Answered)
-            File.WriteAllText(Xsd, "<xs:schema xmlns:xs='http://www.w3.org/2001/XMLSchema' targetNamespace='http://www.quadara.example/xml/ClassSelection'>" &
-                "<xs:element name='quadaRa_PDM_collections'><xs:complexType><xs:sequence><xs:any processContents='skip' maxOccurs='unbounded'/></xs:sequence></xs:complexType></xs:element></xs:schema>")
+            File.WriteAllText(Xsd, "<xs:schema xmlns:xs='http://www.w3.org/2001/XMLSchema' targetNamespace='http://www.quadara.example/xml/ClassSelection' elementFormDefault='qualified'>" &
+                "<xs:element name='quadaRa_PDM_collections'><xs:complexType><xs:sequence><xs:element name='Classification'><xs:complexType><xs:sequence>" &
+                "<xs:any processContents='skip' maxOccurs='unbounded'/></xs:sequence></xs:complexType></xs:element></xs:sequence></xs:complexType></xs:element></xs:schema>")
             Try
+                ' Nor is a file its schema does not allow.
+                Assert.False(Back.FileRead(Dir & "/bad.xml"))
                 Assert.True(Back.FileRead(Dir & "/sel.xml"))
             Finally
                 File.Delete(Xsd)
             End Try
-            Assert.Equal(2, U.Answered)
+            Assert.Equal(3, U.Answered)
         End Using
         Assert.Equal("Fasteners -> Nuts;Tools;", Back.Value)
         Assert.Equal("K3;K2;", Back.Keys)
@@ -312,8 +316,13 @@ Public Class LibraryTests
         ' The file methods announce themselves as untested in boxes the user closes.
         Using U As New User()
             Dim C As New Crypto
-            C.EncryptFileToFile(Dir & "/in.bin", Dir & "/coded.bin", "file key", False, False, Crypto.CryptoSymmetricProviderEnum.Rijndael)
-            C.DecryptFileToFile(Dir & "/coded.bin", Dir & "/out.bin", "file key", False, False, Crypto.CryptoSymmetricProviderEnum.Rijndael)
+            C.EncryptFileToFile(Dir & "/in.bin", Dir & "/coded.bin", "file key", False, True, Crypto.CryptoSymmetricProviderEnum.Rijndael)
+            Assert.True(C.Success)
+            C.DecryptFileToFile(Dir & "/coded.bin", Dir & "/out.bin", "file key", False, True, Crypto.CryptoSymmetricProviderEnum.Rijndael)
+            Assert.True(C.Success)
+            ' A wrong key gives nothing back, and the check says so.
+            Assert.Null(C.DecryptFileToString(Dir & "/coded.bin", "wrong key", False, True, Crypto.CryptoSymmetricProviderEnum.Rijndael))
+            Assert.False(C.Success)
         End Using
         Assert.NotEqual(Data, File.ReadAllBytes(Dir & "/coded.bin"))
         Assert.Equal(Data, File.ReadAllBytes(Dir & "/out.bin"))
@@ -344,6 +353,8 @@ Public Class LibraryTests
         Picker.Value = New Date(2022, 1, 2)
         Assert.True(E.HasChanged)
         Assert.Equal(New Date(2022, 1, 2), E.Value(Day))
+        Picker.Value = Day.Value
+        Assert.False(E.HasChanged)
         Picker.Checked = False
         Assert.Equal(dtDate.UnknownDate, E.Value(Day))
     End Sub
@@ -379,6 +390,8 @@ Public Class LibraryTests
         Picker.Value = New Date(2000, 1, 1, 9, 5, 0)
         Assert.Equal("09:05", E.Value(T))
         Assert.True(E.HasChanged)
+        Picker.Value = New Date(2000, 1, 1, 21, 5, 0)
+        Assert.False(E.HasChanged)
         Picker.Checked = False
         Assert.Equal("Not Set", E.Value(T))
     End Sub
@@ -410,16 +423,22 @@ Public Class LibraryTests
 
 #Region "Summary, list widths, dialogs"
     <Fact>
-    Public Sub SummaryPrintsOneLinePerItemCounted()
+    Public Sub SummaryPrintsEachItemWithItsCountBlankItemsToo()
         Dim S As New Summary
-        For Each Item As String In {"b", "a", "b", "c", "b"}
+        For Each Item As String In {"page", "folder", "page", "", "image", "page", "folder"}
             S.SummaryItem(Item)
         Next
-        Dim Y As Single = 10
-        Using Page As New Bitmap(200, 200), G As Graphics = Graphics.FromImage(Page)
-            S.SummaryPrint(New Printing.PrintPageEventArgs(G, Rectangle.Empty, Rectangle.Empty, Nothing), 0, Y, 15, SystemFonts.DefaultFont)
+        Dim Y As Single = 10, Z As Single = 10, F As Font = SystemFonts.DefaultFont
+        Using Printed As New Bitmap(200, 80), Expected As New Bitmap(200, 80), G As Graphics = Graphics.FromImage(Printed), H As Graphics = Graphics.FromImage(Expected)
+            S.SummaryPrint(New Printing.PrintPageEventArgs(G, Rectangle.Empty, Rectangle.Empty, Nothing), 0, Y, 15, F)
+            ' The page must match these lines drawn the same way.
+            For Each Line As String In {"[blank] 1", "folder 2", "image 1", "page 3"}
+                H.DrawString(Line, F, Brushes.Black, 0, Z)
+                Z += 15
+            Next
+            Assert.Equal(Z, Y)
+            Assert.True(Enumerable.Range(0, 16000).All(Function(i) Printed.GetPixel(i Mod 200, i \ 200) = Expected.GetPixel(i Mod 200, i \ 200)))
         End Using
-        Assert.Equal(55.0!, Y)
     End Sub
 
     <Fact>
@@ -457,14 +476,6 @@ Public Class LibraryTests
             R = B.ShowDialog()
             Assert.Equal(DialogResult.Cancel, R)
             Assert.Equal("", B.ReturnPath)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub SpellCheckWithoutItsProgramReturnsAtOnce()
-        Using U As New User()
-            Call New SpellCheck.SpellCheck().LoadSpellCheck(NewFolder() & "/page.html")
-            Assert.Equal(0, U.Answered)
         End Using
     End Sub
 

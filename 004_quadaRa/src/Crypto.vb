@@ -385,7 +385,7 @@ Public Class Crypto
             Dim bytes1read As Integer = 0
             Dim bytes2read As Integer = 0
             Dim totread As Integer = 0
-            Dim totlen As Integer = 0
+            Dim totlen As Integer = Math.Max(streamold.Length, streamnew.Length)
             Dim i As Integer = 0
 
             Dim bytes1() As Byte = New Byte(BufferSize) {}
@@ -399,6 +399,7 @@ Public Class Crypto
             While totread < totlen
                 bytes1read = reader1.Read(bytes1, 0, BufferSize)
                 bytes2read = reader2.Read(bytes2, 0, BufferSize)
+                totread += bytes1read
 
                 If bytes1read <> bytes2read Then
                     Return False
@@ -564,14 +565,13 @@ Public Class Crypto
             StreamOut.Flush()
             Try
                 StreamOut.Close()
-            Catch
+            Catch : End Try
                 If Verify Then
                     Dim dc As New Crypto()
                     If dc.DecryptFileToString(FilenameOut, Key, Base64, False, SelectedProvider).Equals(Source) Then
                         Success = True
                     End If
                 End If
-            End Try
         Catch e As Exception
             Dim err As New CryptoErrorEventArgs(e)
             OnError(err)
@@ -671,7 +671,7 @@ Public Class Crypto
             Try
                 mStreamOut.Close()
                 mStreamIn.Close()
-            Catch
+            Catch : End Try
                 If Verify Then
                     Dim tmpfilename As String = System.IO.Path.GetTempFileName()
                     Dim dc As New Crypto()
@@ -685,7 +685,6 @@ Public Class Crypto
                         mErrorMsg = es.Message
                     End Try
                 End If
-            End Try
         Catch e As Exception
             Dim err As New CryptoErrorEventArgs(e)
             OnError(err)
@@ -735,7 +734,7 @@ Public Class Crypto
             Try
                 mStreamOut.Close()
                 mStreamIn.Close()
-            Catch
+            Catch : End Try
                 If Verify Then
                     tmpfilename = System.IO.Path.GetTempFileName()
                     Dim dc As New Crypto()
@@ -749,7 +748,6 @@ Public Class Crypto
                         mErrorMsg = es.Message
                     End Try
                 End If
-            End Try
 
         Catch e As Exception
             Dim err As New CryptoErrorEventArgs(e)
@@ -796,13 +794,12 @@ Public Class Crypto
             mStreamOut.Flush()
             Try
                 mStreamOut.Close()
-            Catch
+            Catch : End Try
                 If Verify Then
                     Dim dc As New Crypto()
                     dc.DecryptFileToStream(FilenameOut, Key, Base64, False, SelectedProvider)
                     Success = CompareStreams(dc.StreamOut, mStreamIn)
                 End If
-            End Try
         Catch e As Exception
             Dim err As New CryptoErrorEventArgs(e)
             OnError(err)

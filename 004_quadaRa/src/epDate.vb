@@ -75,15 +75,15 @@ Public Class epDate
     End Sub
 
     ''' <summary>
-    ''' Change tracking compares the picker's formatted Text with mTypeObject.ToString, so the bold
-    ''' mark clears only when dtDate.ToString yields the same custom format.
+    ''' Change tracking compares the picked date, as dtDate.ToString gives it, with
+    ''' mTypeObject.ToString, so picking the original value back clears the bold mark.
     ''' </summary>
     Private Sub mTextBoxRight_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim S As String = ""
         mDateTimeRight.BackColor = ep.ValidColour.Value
         HasChanged = True
         mDateTimeRight.Font = ep.BoldFont
-        If mTypeObject.ToString = mDateTimeRight.Text Then
+        If mTypeObject.ToString = New dtDate(Value(mTypeObject)).ToString Then
             HasChanged = False
             S = ""
             mDateTimeRight.Font = ep.NormalFont

@@ -327,15 +327,15 @@ Public Class epTime
 	End Sub
 
 	''' <summary>
-	''' The picker's Text follows the custom format "  HH:mm", so the panel only counts as
-	''' unchanged when mTypeObject.ToString yields that exact text. Status always ends up empty.
+	''' The picked time, as dtTime.ToString gives it, is compared with mTypeObject.ToString, so
+	''' picking the original value back clears the bold mark. Status always ends up empty.
 	''' </summary>
 	Private Sub mTextBoxRight_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 		Dim msg As String = ""
 		mDateTimeRight.BackColor = ep.ValidColour.Value
 		HasChanged = True
 		mDateTimeRight.Font = ep.BoldFont
-		If mTypeObject.ToString = mDateTimeRight.Text Then
+		If mTypeObject.ToString = New dtTime(Value(mTypeObject)).ToString Then
 			HasChanged = False
 			msg = ""
 			mDateTimeRight.Font = ep.NormalFont

@@ -30,11 +30,11 @@ Public Class Summary
     Public Sub SummaryItem(ByVal Item As String)
         Dim i As Integer
 
-        ' An empty slot is taken by the item, so the first item fills slot 0 instead of adding a
+        ' An unused slot is taken by the item, so the first item fills slot 0 instead of adding a
         ' new one. For example, "a", "b", "a" gives {"a","b"} with counts {2,1}. When the last
         ' slot doesn't match, both arrays grow by one and the new item starts at a count of 1.
         For i = mArray.GetLowerBound(0) To mArray.GetUpperBound(0)
-            If mArray(i) = "" Then mArray(i) = Item
+            If mArray(i) = "" AndAlso mNumber(i) = 0 Then mArray(i) = Item
             If mArray(i) = Item Then
                 mNumber(i) += 1
                 Exit For
