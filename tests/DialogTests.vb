@@ -120,6 +120,53 @@ Public Class DialogTests
         Assert.Equal("", Props.WebImageDirectory)
     End Sub
 
+    ''' <summary>
+    ''' The shipped sample's properties are valid where it lies, so its dialog closes; a main
+    ''' page that does not exist is questioned once and kept.
+    ''' </summary>
+    <Fact>
+    Public Sub SamplePropertiesCloseAndAMissingPageIsQuestioned()
+        Dim Undo As New UnDoReDo(5, New MenuItem, New MenuItem, New ToolBarButton, New ToolBarButton)
+        Dim Tree As New MenuTree(New Panel)
+        Assert.True(Tree.MenuOpenSample())
+        Undo.Dispose()
+        Dim EditForm As New frmEditForm("Menu Properties", "MenuProps")
+        Tree.MenuProperties.CreatePropertiesMenu(EditForm.Panel)
+        Assert.Equal(1, Run(EditForm, Sub() Type(EditForm.Panel, "Main Page", "nopage.htm")))
+        Assert.Equal("nopage.htm", Tree.MenuProperties.MainPage)
+    End Sub
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Shared Function XSetInputFocus(ByVal Display As IntPtr, ByVal Window As IntPtr, ByVal RevertTo As Integer, ByVal Time As IntPtr) As Integer
+    End Function
+
+    ''' <summary>
+    ''' The symbols are read behind a progress window while the symbol dialog opens over the
+    ''' style dialog, which has the focus as a window manager gives it (here the test gives it).
+    ''' </summary>
+    <Fact>
+    Public Sub ProgressWindowGoesOnceTheSymbolsAreRead()
+        Dim Tree As New MenuTree(New Panel)
+        Tree.AddRoot()
+        Dim EditForm As New frmEditForm("Menu Style", "Style")
+        Tree.MenuStyle.CreatePropertiesMenu(EditForm.Panel)
+        Dim Symbol As epSymbolFile = EditForm.Panel.Controls.OfType(Of epSymbolFile).First
+        Dim Picker As New Timer With {.Interval = 100}
+        AddHandler Picker.Tick, Sub()
+                                    For Each F As SymbolDialog In Application.OpenForms.OfType(Of SymbolDialog).ToArray
+                                        F.DialogResult = DialogResult.Cancel
+                                    Next
+                                End Sub
+        Picker.Start()
+        Run(EditForm, Sub()
+                          Dim X11 As System.Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+                          XSetInputFocus(X11.GetField("DisplayHandle", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), EditForm.Handle, 2, IntPtr.Zero)
+                          Symbol.GetType.GetMethod("ButtonPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Symbol, Nothing)
+                      End Sub)
+        Picker.Dispose()
+        Assert.Empty(Application.OpenForms.OfType(Of ProgressBar))
+    End Sub
+
     <Fact>
     Public Sub PreferenceIsReadAtTheNextStart()
         Dim Prefs As New Preferences()

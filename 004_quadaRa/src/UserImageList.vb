@@ -76,7 +76,7 @@ Public Class UserImageList
             Call Add(sFileName)
             mBacklogNames.Remove(1)
         End While
-        wPrgBar.Close()
+        wPrgBar.Dispose()
         Cursor.Current = currentCursor
     End Sub
     ''' <summary>

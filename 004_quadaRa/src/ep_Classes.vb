@@ -547,7 +547,7 @@ Public Class epURL
 	''' </summary>
 	Private Sub epURL_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Validating
 		If Not Me.HasChanged Then Exit Sub
-		If Me.mTextBoxRight.BackColor.Equals(ep.WarningColour) Then
+		If Me.mTextBoxRight.BackColor.Equals(ep.WarningColour.Value) Then
 			If Msg.ProgMsg("URL", mStatus & " - do you wish to continue", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
 				e.Cancel = True
 				Exit Sub
