@@ -290,8 +290,9 @@ Public Class LogFile
 			If currentTheads.Count = 0 Then
 				Write(" No Threads")
 			End If
+			' Mono lists a thread it can't read as Nothing.
 			For Each currentThread In currentTheads
-				Write("   Thread: " + currentThread.Id.ToString + " Started:" + currentThread.StartTime.ToString + " State: " + CStr(currentThread.ThreadState.ToString))
+				If Not currentThread Is Nothing Then Write("   Thread: " + currentThread.Id.ToString + " Started:" + currentThread.StartTime.ToString + " State: " + CStr(currentThread.ThreadState.ToString))
 			Next
 
 			Write("End of Process/Thread Information")
