@@ -338,11 +338,8 @@ Public Class FileAndTreeTests
             Assert.Equal(1, Boxes.Shown.Count) ' the count of new flags reset
 
             ' the Properties window counts the pages
-            Dim Pages As String = Nothing
-            For Each Row As Control In Main.MdiChildren.OfType(Of frmProperties)().First.Controls(0).Controls
-                If TypeOf Row Is quadaRa.epStatus AndAlso CType(Row, quadaRa.epStatus).LabelText = "No of Pages" Then Pages = CType(Row, quadaRa.epStatus).TypeObject.ToString
-            Next
-            Assert.Equal("3", Pages)
+            Dim Pages As quadaRa.epStatus = Editor(Main.MdiChildren.OfType(Of frmProperties)().First, "No of Pages")
+            Assert.Equal("3", Pages.TypeObject.ToString)
 
             ' with Confirm Delete on, No keeps the page
             quadaRa.OnOffIndicator.OnOffValue("ConfirmDelete") = True
