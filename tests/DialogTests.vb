@@ -131,9 +131,13 @@ Public Class DialogTests
         Assert.True(Tree.MenuOpenSample())
         Undo.Dispose()
         Dim EditForm As New frmEditForm("Menu Properties", "MenuProps")
-        Tree.MenuProperties.CreatePropertiesMenu(EditForm.Panel)
-        Assert.Equal(1, Run(EditForm, Sub() Type(EditForm.Panel, "Main Page", "nopage.htm")))
-        Assert.Equal("nopage.htm", Tree.MenuProperties.MainPage)
+        Dim Props As MenuProperties = Tree.MenuProperties
+        Props.CreatePropertiesMenu(EditForm.Panel)
+        Dim Questions As Integer = Run(EditForm, Sub() Type(EditForm.Panel, "Main Page", "nopage.htm"))
+        ' Closing the design releases the shipped file that it holds locked while open.
+        Tree.Close()
+        Assert.Equal(1, Questions)
+        Assert.Equal("nopage.htm", Props.MainPage)
     End Sub
 
     <Runtime.InteropServices.DllImport("libX11")>
