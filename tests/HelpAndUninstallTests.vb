@@ -104,7 +104,8 @@ Public Class HelpAndUninstallTests
     ''' Plays the Windows installer's part, which Mono's installutil can't: the shipped help.con is
     ''' copied into a program folder, and the context carries assemblypath as a Windows path, set
     ''' after the context is made, since Mono's InstallContext lowercases the values given to its
-    ''' constructor. Uninstall gets the state Install saved.
+    ''' constructor. Every page expanded must equal the shipped page of that name. Uninstall gets
+    ''' the state Install saved.
     ''' </summary>
     <Fact>
     Public Sub InstallerHelpExpandsHelpAndUninstallRemovesHelpLogAndTips()
@@ -118,7 +119,9 @@ Public Class HelpAndUninstallTests
         mAnswer = DialogResult.OK
         Dim t As Timer = Answering()
         Installer.Install(State)
-        Assert.Equal(System.IO.File.ReadAllText(Path.Combine(Pages, "indexmenustyle.htm")), System.IO.File.ReadAllText(Dir & "/help/indexmenustyle.htm"))
+        For Each Page As String In Directory.GetFiles(Dir & "/help")
+            Assert.Equal(System.IO.File.ReadAllBytes(Path.Combine(Pages, Path.GetFileName(Page))), System.IO.File.ReadAllBytes(Page))
+        Next
         Assert.Equal(Directory.GetFiles(Pages).Length, Directory.GetFiles(Dir & "/help").Length)
 
         Directory.CreateDirectory(Dir & "/tips")
