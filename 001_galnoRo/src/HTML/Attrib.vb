@@ -54,7 +54,7 @@ Public Class Attrib
     End Property
 
     ''' <summary>
-    ''' If m_Value cannot be converted, a message box is shown and the getter returns 0.
+    ''' If m_Value cannot be converted, a message box is shown and the conversion error is passed on to the caller.
     ''' </summary>
     Public Property iValue() As Integer
         Get
@@ -62,6 +62,7 @@ Public Class Attrib
                 iValue = CInt(m_Value)
             Catch
                 MsgBox("Error")
+                Throw
             End Try
 
         End Get
@@ -127,7 +128,7 @@ Public Class Attrib
             mpURL.OffSetURL(Base) = sFile
             ' Later checks overwrite earlier ones, so "Exists" beats "External", which beats
             ' "INVALID".
-            ischrValidLink = "INVALID  :"
+            ischrValidLink = "INVALID "
             If mpURL.External Then
                 ischrValidLink = "External"
             End If
