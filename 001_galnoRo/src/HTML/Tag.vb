@@ -36,16 +36,15 @@ Public Class Tag
 				Value = Mid(Value, 2)
 			End If
 			' The ">" is removed before the backslash test so that the test sees the backslash:
-			' "br\>" becomes "br\" and then "br". If Value is empty at any of these Len-based
-			' checks, as it is for "", "<" or ">", Mid gets a start of 0, which the Visual Basic
-			' runtime rejects with an ArgumentException.
-			If Mid(Value, Len(Value), 1) = ">" Then
+			' "br\>" becomes "br\" and then "br". If Value is empty at either of these end
+			' checks, as it is for "", "<" or ">", Right returns "" and nothing is removed.
+			If Right(Value, 1) = ">" Then
 				Value = Mid(Value, 1, Len(Value) - 1)
 			End If
 			' Only a backslash is stripped; a forward slash stays. So "<br/>" stores "BR/" and
 			' "</p>" stores "/P", and neither matches an entry in HTMLTags.Tags. That leaves Valid
 			' False and Type Unknown.
-			If Mid(Value, Len(Value), 1) = "\" Then
+			If Right(Value, 1) = "\" Then
 				Value = Mid(Value, 1, Len(Value) - 1)
 			End If
 			' Tabs, carriage returns and line feeds become spaces so that the single search for a
