@@ -221,18 +221,17 @@ Partial Public Class HTMLParser
             ' With no '<' left, the end of the string is used, so the trailing text still gets
             ' the non-tag colour.
             If i = 0 Then
-                i = HTMLStringLength
+                i = HTMLStringLength + 1
             End If
 
             ' Deal with a non tag
             If i > iStart Then
                 ' This should colour code the non tags
-                RichText.SelectionStart = iStart
-                ' The selection starts at zero-based index iStart, one past the 1-based
-                ' iStart, and runs through the character after the '<'. CheckTag recolours
-                ' that overlap when it formats the tag. Example: "ab<p>" with iStart 1 and i 3
-                ' selects indices 1 to 3, "b<p".
-                RichText.SelectionLength = i - iStart + 1
+                RichText.SelectionStart = iStart - 1
+                ' The selection starts at the zero-based index of the 1-based iStart and
+                ' stops before the '<'. Example: "ab<p>" with iStart 1 and i 3 selects
+                ' indices 0 to 1, "ab".
+                RichText.SelectionLength = i - iStart
                 RichText.SelectionColor = Color.Red
                 ' iStart now sits on the '<'.
                 iStart = i
@@ -691,7 +690,7 @@ Partial Public Class HTMLParser
                     If Not InQuotes Then
                         ' Try and find endtag
 
-                        If i + Len(EndTag) <= Len(Chars) Then
+                        If i + Len(EndTag) - 1 <= Len(Chars) Then
 
                             Match = Mid(Chars, i, Len(EndTag))
                             Match = LCase(Match)
