@@ -70,16 +70,20 @@ Friend Module MenuStatus
             ' If the icon file cannot be loaded, the error is ignored and the panel keeps its
             ' previous icon.
             Try
+                Dim mOldTextIcon As System.Drawing.Icon = PanelText.Icon
                 PanelText.Icon = New System.Drawing.Icon(quadaRa.Functions.File.AppPath & "\images\" & mIconName)
+                If Not mOldTextIcon Is Nothing Then mOldTextIcon.Dispose()
             Catch
             End Try
 
             Try
+                Dim mOldNewIcon As System.Drawing.Icon = PanelNew.Icon
                 If mNewFlag Then
                     PanelNew.Icon = New System.Drawing.Icon(quadaRa.Functions.File.AppPath & "\images\z_new_small.ico")
                 Else
                     PanelNew.Icon = New System.Drawing.Icon(quadaRa.Functions.File.AppPath & "\images\z_new_small_grey.ico")
                 End If
+                If Not mOldNewIcon Is Nothing Then mOldNewIcon.Dispose()
             Catch
                 ' If neither new-flag icon can be loaded, the flag is shown as text instead.
                 PanelNew.Text = Str(mNewFlag)
