@@ -507,6 +507,7 @@ Partial Public Class frmMain
     Dim Panel As Panel = ef.Panel
     mPreferences.CreatePropertiesMenu(Panel)
     ef.ShowDialog()
+    ef.Dispose()
     ef = Nothing
 
     'update the menu checks
@@ -515,6 +516,10 @@ Partial Public Class frmMain
     mConfirmDelete.Value = MenuToolsConfirmDelete.Checked
     pu = Preferences.Type.DropIntoFolders
     MenuToolsDropIntoFolders.Checked = mPreferences(pu)
+    ToolBarEditDropIntoFolders.Pushed = MenuToolsDropIntoFolders.Checked
+    If MenuTree IsNot Nothing Then
+      MenuTree.DropIntoFolders = MenuToolsDropIntoFolders.Checked
+    End If
 
   End Sub
   'end user preferences
