@@ -332,7 +332,7 @@ Partial Public Class frmMain
                 ' The tree is repainted so the new selection is visible before the context menu
                 ' opens.
                 currentNode.TreeView.Refresh()
-                ContextMenuTV.Show(Me, New Point(e.X, e.Y))
+                ContextMenuTV.Show(MenuTree, New Point(e.X, e.Y))
 
             End If
 
@@ -427,7 +427,7 @@ Partial Public Class frmMain
             If shortPoint.Y < 0 Then
                 ixberoTreeNode.ScrollUp(MenuTree)
             End If
-            If shortPoint.Y > MenuTree.Bottom - 4 Then
+            If shortPoint.Y > MenuTree.ClientSize.Height - 4 Then
                 ixberoTreeNode.ScrollDown(MenuTree)
             End If
             ' Release the current node if it was set
