@@ -1157,8 +1157,8 @@ Public Class MenuNode
         If Me.mNewFlag.Value Then NewFlag = "1"
 
         PrintLine(FileNo, Imagelist & q & "," & Trim(Str(Level)) & "," & q & title & _
-        q_comma_q & URL & q_comma_q & Target & q_comma_q & OpenName & _
-        q_comma_q & ClosedName & q_comma_q & MouseOverText & q_comma_q & NewFlag & q & "));")
+        q_comma_q & URL & q_comma_q & Replace(Replace(Target, "\", "\\"), q, "\" & q) & q_comma_q & OpenName & _
+        q_comma_q & ClosedName & q_comma_q & Replace(Replace(MouseOverText, "\", "\\"), q, "\" & q) & q_comma_q & NewFlag & q & "));")
 
     End Sub
     ''' <summary>
