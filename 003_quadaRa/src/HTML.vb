@@ -187,9 +187,6 @@ FILEERROR:
     ''' when no title text is found.
     ''' </summary>
     Shared Function GetPageTitle(ByRef URLin As String) As String
-        If Dir(URLin) = "" Then
-            Return ("File does not exist " & URLin)
-        End If
         Dim FileNum As Integer
         Dim Title As String
         Dim line As String
@@ -198,9 +195,6 @@ FILEERROR:
         Dim filename As String
         FileNum = FreeFile()
         filename = URLin
-        If InStr(1, LCase(filename), ".htm", CompareMethod.Text) = 0 Then
-            Return (Replace(filename, "\", "/", 1, -1, CompareMethod.Text))
-        End If
 
         pos = InStr(1, LCase(filename), ".htm#", CompareMethod.Text)
         If pos > 0 Then
@@ -209,6 +203,12 @@ FILEERROR:
         pos = InStr(1, LCase(filename), ".html#", CompareMethod.Text)
         If pos > 0 Then
             filename = Mid(filename, 1, pos + 4)
+        End If
+        If Dir(filename) = "" Then
+            Return ("File does not exist " & URLin)
+        End If
+        If InStr(1, LCase(filename), ".htm", CompareMethod.Text) = 0 Then
+            Return (Replace(filename, "\", "/", 1, -1, CompareMethod.Text))
         End If
 
         Try
