@@ -175,6 +175,11 @@ Public Class HTMLfile
                 End If
                 chr_ = chr_ + 1
             End While
+            If inString_ Then
+                LiteralCount = LiteralCount + 1
+                out = out & "__" & Trim(Str(LiteralCount)) & "__"
+                pLiterals = pLiterals & literal & vbCr
+            End If
             m_StatusBar.Reset("Compressing file - Replacing literal strings -" & _
                 Str(looper) & " of" & Str(UBound(lines)), looper, 0, UBound(lines))
             out = out & vbCr
@@ -236,7 +241,7 @@ Public Class HTMLfile
 
     ''' <summary>
     ''' Applies a table of 33 search and replace pairs in index order. Line feeds become spaces,
-    ''' runs of spaces collapse, spaces around operators, brackets and tag ends go, and CRs after {,
+    ''' runs of spaces collapse, spaces around operators and brackets go, and CRs after {,
     ''' }, &gt; and ; are joined up. Placeholders contain no characters from the table, so literals
     ''' stay intact. Example: a = b ;, followed by CRLF, becomes a=b ; because no pair matches " ;".
     ''' </summary>
@@ -294,9 +299,9 @@ Public Class HTMLfile
         searchfor(22) = "} "
         replacewith(22) = "}"
         searchfor(23) = "> "
-        replacewith(23) = ">"
+        replacewith(23) = "> "
         searchfor(24) = " <"
-        replacewith(24) = "<"
+        replacewith(24) = " <"
         searchfor(25) = vbCr & " "
         replacewith(25) = vbCr
         searchfor(26) = " " & vbCr
@@ -319,10 +324,15 @@ Public Class HTMLfile
             ptr1 = 0
             While ptr1 <= UBound(replacewith)
                 loopswitch = True
-                ' Every replacement is shorter than its search string, so each Replace either
+                ' No replacement is longer than its search string, so each Replace either
                 ' shrinks the text or leaves its length unchanged; this loop stops once nothing
                 ' more matches.
                 While (loopswitch = True)
+                    ' Keeps the space in "- -" and "+ +" so they do not become -- or ++.
+                    If ptr1 = 3 Then
+                        StringOut = Replace(Replace(StringOut, "- -", "-" & vbNullChar & "-"), "- -", "-" & vbNullChar & "-")
+                        StringOut = Replace(Replace(StringOut, "+ +", "+" & vbNullChar & "+"), "+ +", "+" & vbNullChar & "+")
+                    End If
                     strlen = Len(StringOut)
                     StringOut = Replace(StringOut, searchfor(ptr1), replacewith(ptr1))
                     If (strlen = Len(StringOut)) Then loopswitch = False
@@ -330,6 +340,7 @@ Public Class HTMLfile
                 ptr1 = ptr1 + 1
             End While
         Next loop1
+        StringOut = Replace(StringOut, vbNullChar, " ")
     End Sub
 
     ''' <summary>
