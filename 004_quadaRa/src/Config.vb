@@ -31,7 +31,7 @@ Public Class Config
 
     Filename = Functions.File.AppDataPath & "\application_config.xml"
     file.ValueFromString = OldFilename
-    If file.Exists() Then
+    If file.Exists() AndAlso Not System.IO.File.Exists(Filename) Then
       System.IO.File.Move(OldFilename, Filename)
     End If
     file.ValueFromString = Filename
@@ -50,14 +50,15 @@ Public Class Config
     If file.Exists Then
       If file.LastWriteTime.CompareTo(LastWrite) = 0 Then Exit Sub
       Try
-        Dim x As XmlTextReader = New XmlTextReader(Filename)
+        Using x As XmlTextReader = New XmlTextReader(Filename)
         ' Setting XmlResolver to Nothing stops the reader from resolving external DTDs or
         ' entities.
         x.XmlResolver = Nothing
         doc.Load(x)
-        x.Close()
+        End Using
       Catch ex As Exception
         Functions.Msg.FileErr("Config", "Unable to read " & Filename & " file", ex)
+        Initialised = False
         Exit Sub
       End Try
     ElseIf Not mIntialisedNoFile Then
