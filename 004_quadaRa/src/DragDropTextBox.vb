@@ -37,7 +37,13 @@ Public Class DragDropTextBox
         ' in case another control has no text and the Selection start
         ' would be lost.
         DropPosition = GetPosition(e.X, e.Y)
+        ' A drop inside the text being moved leaves it where it is.
+        If DragDropText <> "" AndAlso DropPosition > DragDropStart AndAlso DropPosition < DragDropStart + DragDropLength Then
+          e.Effect = DragDropEffects.None
+          Exit Sub
+        End If
         Me.Text = Me.Text.Insert(DropPosition, droppedText)
+      Else
         e.Effect = DragDropEffects.None
       End If
     End If
