@@ -174,13 +174,17 @@ Public Class epImageFile
         PictureBox.Visible = False
     End Sub
     Private Function GetImageFile(ByVal file As String, ByVal FileExtDesc As String, ByVal BaseDir As String) As String
-        Dim openFile As New OpenFileDialog
+        Using openFile As New OpenFileDialog
 
         ' Set the dialog form caption.
         openFile.Title = "Select file"
         ' Get file extensions
         Dim strExtensions As String = "*.gif;*.jpg;*jpeg"
-        openFile.InitialDirectory = BaseDir & file
+        If file = "" Then
+            openFile.InitialDirectory = BaseDir
+        Else
+            openFile.InitialDirectory = System.IO.Path.GetDirectoryName(System.IO.Path.Combine(BaseDir, file))
+        End If
         ' With FileExtDesc "Image Files", the filter reads "Image Files
         ' (*.gif;*.jpg;*jpeg)|*.gif;*.jpg;*jpeg|All Files (*.*)|*.*". FilterIndex 1 selects the
         ' first pair.
@@ -194,6 +198,7 @@ Public Class epImageFile
             ' Return the file path
             Return (openFile.FileName)
         End If
+        End Using
         Return ""
     End Function
 
@@ -330,11 +335,12 @@ Public Class epFont
     ''' closes.
     ''' </summary>
     Private Function GetFont(ByVal aFont As Font) As Font
-        Dim FontDlg As New FontDialog()
+        Using FontDlg As New FontDialog()
 
         FontDlg.Font = aFont
         FontDlg.ShowDialog()
         Return FontDlg.Font
+        End Using
 
     End Function
 
