@@ -116,8 +116,13 @@ Public Class File_with_EditPanel
 
     Public Sub ClearPropertiesMenu(ByVal panel As Panel)
         If panel.Controls.Count = 0 Then Exit Sub
-        ' Clear removes the rows but does not dispose them; the fields keep them until the
-        ' next CreatePropertiesMenu replaces them.
+        ' Clear removes the rows but does not dispose them, so they are disposed here once
+        ' removed.
+        Dim removed(panel.Controls.Count - 1) As Control
+        panel.Controls.CopyTo(removed, 0)
         panel.Controls.Clear()
+        For Each c As Control In removed
+            c.Dispose()
+        Next
     End Sub
 End Class
