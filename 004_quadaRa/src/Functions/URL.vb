@@ -18,6 +18,7 @@ Public Class URL
         If LCase(Mid(FullURL, 1, 6)) = "https:" Then Return True
         If LCase(Mid(FullURL, 1, 4)) = "ftp:" Then Return True
         If LCase(Mid(FullURL, 1, 7)) = "mailto:" Then Return True
+        If InStr(FullURL, ":", CompareMethod.Text) = 0 And Not ConvertForwardSlash(FullURL).StartsWith("\") Then Return True
         FullURL = ToRelAddr(FullURL, BaseDir)
         Return True
     End Function
@@ -84,7 +85,7 @@ Public Class URL
             URLPiece = ""
             If ix > 0 Then URLPiece = Mid(URL, 1, ix)
 
-            If URLPiece <> BasePiece Then
+            If StrComp(URLPiece, BasePiece, CompareMethod.Text) <> 0 Then
                 If ix > 0 Then
                     URL = "../" & Mid(URL, 1, ix - 1) & "/" & Mid(URL, ix + 1)
                 Else
@@ -124,7 +125,7 @@ Public Class URL
         Result = WebSite
         If Trim(Base) <> "" _
             AndAlso WebSite <> "" _
-                AndAlso Mid(Base, 1, Len(WebSite)) = WebSite Then
+                AndAlso StrComp(Mid(Base, 1, Len(WebSite)), WebSite, CompareMethod.Text) = 0 Then
             pos1 = InStrRev(Base, "\", , CompareMethod.Text)
             If pos1 <> 0 Then
                 RelAddr = Mid(Base, 1, pos1)
