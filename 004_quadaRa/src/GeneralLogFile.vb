@@ -196,11 +196,12 @@ Friend Sub ViewLogFile(ByVal Text As String)
     dlog = Nothing
 End Sub
 ''' <summary>
-''' Closes the file before reading and reopens it afterwards. Closing writes out any buffered
+''' Closes the file before reading and reopens it afterwards if it was open. Closing writes out any buffered
 ''' lines so they appear in the text, and reopening lets Write keep working.
 ''' </summary>
 Public Function GetLogFileText() As String
     Dim d As dtFile
+    Dim wasOpen As Boolean = mFileno > 0
 
     StopLogFile()
     If mFileName <> "" Then
@@ -209,7 +210,7 @@ Public Function GetLogFileText() As String
     Else
         GetLogFileText = mLogName & " log file has not been started"
     End If
-    StartLogFile()
+    If wasOpen Then StartLogFile()
 End Function
 
 Public Function Filename() As String
