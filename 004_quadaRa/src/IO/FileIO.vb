@@ -242,7 +242,12 @@ Namespace IO
             Else
                 ' No data is written here: the current file is moved to .bak1 and the changed flag
                 ' cleared, leaving FileName free for the new content to be written to.
-                RenameFiles()
+                Try
+                    RenameFiles()
+                Catch ex As Exception
+                    Msg.FileErr("Save", "Unable to make backup copy", ex)
+                    Return False
+                End Try
                 ProgServices.HasNotChanged()
                 Return True
             End If
@@ -265,7 +270,7 @@ Namespace IO
             Next
             Try
                 Rename(FileName, FileName & ".bak1")
-            Catch
+            Catch ex As Exception When Not System.IO.File.Exists(FileName)
             End Try
         End Sub
         Function FileSaveAs(ByRef FileExtDesc As String, ByRef FileExtension1 As String, ByRef FileExtension2 As String, Optional ByRef FN As String = "*") As Boolean
