@@ -187,7 +187,9 @@ Public Class IconMenuItem
              Try
 
                  'Draw tick
-                 e.Graphics.DrawIcon(New Icon(File.AppResources & "\checkmrk.ico"), e.Bounds.Left + 2, e.Bounds.Top + 2)
+                 Using checkIcon As New Icon(File.AppResources & "\checkmrk.ico")
+                     e.Graphics.DrawIcon(checkIcon, e.Bounds.Left + 2, e.Bounds.Top + 2)
+                 End Using
 
              Catch ex As System.Exception
                  Msg.ProgErr("Installation error", ex.Message, MsgBoxStyle.OkOnly)
@@ -220,13 +222,16 @@ Public Class IconMenuItem
              '
              Dim iTempBottom As Double = rBack.Y + ((rBack.Height) / 2)
              Dim iBottom As Single = iTempBottom
-             e.Graphics.DrawLine(New Pen(Color.DarkGray), rBack.X, iBottom, rBack.X + rBack.Width, iBottom)
+             Using separatorPen As New Pen(Color.DarkGray)
+                 e.Graphics.DrawLine(separatorPen, rBack.X, iBottom, rBack.X + rBack.Width, iBottom)
+             End Using
 
          Else
              '
              ' No? -> Draw item text...
              '
-             e.Graphics.DrawString(Me.Text, m_font, CType(New SolidBrush(foreColor), Brush), e.Bounds.Left + 25, e.Bounds.Top + 2, stringFormat)
+             foreBrush = New SolidBrush(foreColor)
+             e.Graphics.DrawString(Me.Text, m_font, foreBrush, e.Bounds.Left + 25, e.Bounds.Top + 2, stringFormat)
 
              '
              ' Draw shortcut...
@@ -239,9 +244,10 @@ Public Class IconMenuItem
                  Dim keyString As String = converter.ConvertToString(k)
                  Dim s As SizeF = e.Graphics.MeasureString(keyString, m_font, 10000, stringFormat)
                  Dim keyStringWidth As Integer = CType(s.Width, Integer)
-                 e.Graphics.DrawString(keyString, m_font, CType(New SolidBrush(foreColor), Brush), e.Bounds.Right - keyStringWidth - 10, e.Bounds.Top + 2, stringFormat)
+                 e.Graphics.DrawString(keyString, m_font, foreBrush, e.Bounds.Right - keyStringWidth - 10, e.Bounds.Top + 2, stringFormat)
 
              End If
+             foreBrush.Dispose()
          End If
 
          stringFormat.Dispose()
