@@ -54,7 +54,13 @@ Public Class LVFunctions
         Dim wedit(iLast) As epNumeric
         Dim hp As epHeading
         With Form.panel
+            Dim oldControls(.Controls.Count - 1) As Control
+            .Controls.CopyTo(oldControls, 0)
             .Controls.Clear()
+            For Each c As Control In oldControls
+                If TypeOf c Is epNumeric Then RemoveHandler CType(c, epNumeric).Validated, AddressOf epWidth_Validated
+                c.Dispose()
+            Next
             .Enabled = False
             .Controls.Add(New epEnd)
 
