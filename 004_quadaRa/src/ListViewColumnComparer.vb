@@ -58,6 +58,7 @@ Public Class ListViewColumnComparer
          Select Case SortType
             Case SortColType.colText
                If mSortNullToEnd Then
+                  If text1.Replace(" ", "").Length = 0 AndAlso text2.Replace(" ", "").Length = 0 Then Return 0
                   If text1.Replace(" ", "").Length = 0 Then Return 1
                   If text2.Replace(" ", "").Length = 0 Then Return -1
                End If
