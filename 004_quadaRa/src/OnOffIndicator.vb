@@ -72,7 +72,7 @@ Public Class OnOffIndicator
 			If mCollection Is Nothing Then
 				Msg.ProgErr("OnOFF indicator", "Collection object is null", MsgBoxStyle.OkOnly)
 			Else
-				tmp = CType(mCollection(Indicator), OnOffIndicator)
+				tmp = If(mCollection.Contains(Indicator), CType(mCollection(Indicator), OnOffIndicator), Nothing)
 				If tmp Is Nothing Then
 					Msg.ProgErr("OnOFF indicator", "Object not found: " & Indicator, MsgBoxStyle.OkOnly)
 					Return (False)
@@ -86,7 +86,7 @@ Public Class OnOffIndicator
 			If mCollection Is Nothing Then
 				Msg.ProgErr("OnOFF indicator", "Collection object is null", MsgBoxStyle.OkOnly)
 			Else
-				tmp = CType(mCollection(Indicator), OnOffIndicator)
+				tmp = If(mCollection.Contains(Indicator), CType(mCollection(Indicator), OnOffIndicator), Nothing)
 				If tmp Is Nothing Then
 					Msg.ProgErr("OnOFF indicator", "Object not found: " & Indicator, MsgBoxStyle.OkOnly)
 				Else
