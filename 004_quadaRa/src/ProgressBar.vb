@@ -35,9 +35,9 @@ Partial Public Class ProgressBar
 	Public Sub Reset(ByVal Text As String, ByVal value As Integer, ByVal min As Integer, ByVal max As Integer)
 		SetText(Text)
 		If ProgressBar1.Visible Then
-			ProgressBar1.Value = value
 			ProgressBar1.Minimum = min
 			ProgressBar1.Maximum = max
+			ProgressBar1.Value = value
 		End If
 		If Not min = 0 Then
 			ProgressBar1.Visible = min < max
@@ -48,10 +48,10 @@ Partial Public Class ProgressBar
 	Public Sub Reset(ByVal Text As String, Optional ByVal Value As Integer = 0)
 		SetText(Text)
 		If ProgressBar1.Visible Then
-			ProgressBar1.Value = Value
-			If ProgressBar1.Value > ProgressBar1.Maximum Then
-				ProgressBar1.Value = ProgressBar1.Minimum
+			If Value > ProgressBar1.Maximum Then
+				Value = ProgressBar1.Minimum
 			End If
+			ProgressBar1.Value = Value
 		End If
 		Me.Refresh()
 	End Sub
