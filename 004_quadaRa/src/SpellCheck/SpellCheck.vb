@@ -14,6 +14,7 @@ Public Class SpellCheck
         If System.IO.File.Exists(Lnk) Then
             Try
                 p.FileName = Lnk
+                p.Arguments = """" & FileName & """"
                 ' Opening a shortcut goes through the shell, so the spell checker's process is
                 ' looked up by name below rather than taken from Process.Start. If no process by
                 ' that name is found, the method returns without waiting.
@@ -32,6 +33,7 @@ Public Class SpellCheck
                     End While
                 End If
             Catch e As Exception
+                Msg.FileErr("Spell Check", "Unable to start the spell checker", e)
             End Try
         End If
 
