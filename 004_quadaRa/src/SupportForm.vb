@@ -35,16 +35,16 @@ Partial Public Class SupportForm
         ' %0d%0a is the percent-encoded CR LF pair, needed because this text becomes the body of a
         ' mailto URI rather than a normal string.
         sEMAil = "To quadaRa" & "%0d%0a%0d%0a" & _
-                 sProgramName & "%0d%0a" & _
-                 sVersion & "%0d%0a" & _
-                 sPath & "%0d%0a" & _
-                 sRegistration & "%0d%0a%0d%0a" & _
+                 Uri.EscapeDataString(sProgramName) & "%0d%0a" & _
+                 Uri.EscapeDataString(sVersion) & "%0d%0a" & _
+                 Uri.EscapeDataString(sPath) & "%0d%0a" & _
+                 Uri.EscapeDataString(sRegistration) & "%0d%0a%0d%0a" & _
                  "Please investigate the following problem" & _
                  "%0d%0a%0d%0a%0d%0a" & _
                  "PLEASE INSERT DETAILS OF THE APPLICATION AND THE ERROR" & _
                  "%0d%0a%0d%0a%0d%0a" & _
                  "If reporting an error please attach the following file once you have closed the application" & _
-                 "%0d%0a" & sLogFileName & _
+                 "%0d%0a" & Uri.EscapeDataString(sLogFileName) & _
                  "%0d%0a-------------------------%0d%0a"
 
         ' Shows the same log file path as the mail body, in quotes, so the user can find the file
@@ -60,8 +60,8 @@ Partial Public Class SupportForm
         ' Makes the whole label text, from index 0 for its full length, one link whose LinkData is
         ' the mailto URI that the click handler later starts.
         Me.LinkLabel1.Links.Add(0, Len(Me.LinkLabel1.Text),
-                                "mailto:Support@supportdesk.example ?subject=Application Support, " & _
-                                sProgramName & ", " & sVersion & _
+                                "mailto:Support@supportdesk.example?subject=Application Support, " & _
+                                Uri.EscapeDataString(sProgramName) & ", " & Uri.EscapeDataString(sVersion) & _
                                 "&body=" & sEMAil)
         AddHandler LinkLabel1.LinkClicked, AddressOf linkLabel1_LinkClicked
         Me.Controls.Add(Me.LinkLabel1)
@@ -111,6 +111,7 @@ Partial Public Class SupportForm
         Dim pv As New frmProcessViewer
         ' Modal, so this form waits until the viewer closes.
         pv.ShowDialog()
+        pv.Dispose()
     End Sub
 
     Private Sub MenuItemDebug_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemDebug.Click
