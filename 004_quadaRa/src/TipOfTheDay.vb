@@ -94,7 +94,7 @@ Public Class TipOfTheDay
                 intE1 = InStrRev(rtbTmp.Text, m_const_strTrennz)
                 iStart = InStr(rtbTmp.Text, m_const_strTrennz)
                 iEnd = iStart
-                While iEnd <> 0
+                While iEnd <> 0 AndAlso iEnd <> intE1
                     ' Example with text "***\nA\n***\nB\n***": iStart=1 and intE1=13. On the first
                     ' pass intE2=7, and both deletions leave "A\n". On the second pass intE2=13,
                     ' which leaves "B\n", and the loop then exits.
@@ -116,6 +116,8 @@ Public Class TipOfTheDay
                     If iEnd = intE1 Then Exit While
                 End While
             Next
+            rtbTmp.Dispose()
+            rtbNewTip.Dispose()
         End If
 
     End Sub
