@@ -281,6 +281,7 @@ Public Class UnDoReDo
         Call CreatePropertiesMenu(pan)
         pan.FindForm.ResumeLayout(True)
         frpEditProperty.ShowDialog()
+        frpEditProperty.Dispose()
     End Sub
     ''' <summary>
     ''' Controls are added in reverse order: the end marker first, then redo entries from
@@ -296,9 +297,8 @@ Public Class UnDoReDo
         Dim s As dtStatusText
         wC = New epEnd()
         Panel.Controls.Add(wC)
-        ' The Redo button's enabled state is used as the test for whether any redo entries
-        ' exist.
-        If m_ButReDo.Enabled Then
+        ' Redo entries exist when a saved slot lies above Current.
+        If MaxSave > Current Then
             For n = MaxSave To Current + 1 Step -1
                 s = New dtStatusText(RedoAction(n))
                 wS = New epStatus("[" & Trim(Str(n)) & "] " & DateStamp(n), s)
