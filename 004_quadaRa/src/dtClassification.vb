@@ -287,15 +287,17 @@ Public Class dtClassification
   Public Sub FileWrite(ByVal FileName As String)
     Dim xmlSegments As XmlDocument
     xmlSegments = CreateXMLDocument()
+    Dim writer As XmlTextWriter = Nothing
     Try
-      Dim writer As XmlTextWriter = New XmlTextWriter(FileName, System.Text.Encoding.UTF8)
+      writer = New XmlTextWriter(FileName, System.Text.Encoding.UTF8)
       writer.Formatting = Formatting.Indented
       writer.Indentation = 3
       xmlSegments.WriteTo(writer)
       writer.Flush()
-      writer.Close()
     Catch ex As Exception
       Msg.FileErr("Write XML document", "Unable to open file for write", ex)
+    Finally
+      If writer IsNot Nothing Then writer.Close()
     End Try
   End Sub
 
