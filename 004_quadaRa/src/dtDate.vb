@@ -75,12 +75,14 @@ Public Class dtDate
   Public Overrides WriteOnly Property ValueFromString() As String
     Set(ByVal value As String)
       Try
-        ' ISO text such as "2005-10-01" is rearranged to "01/10/2005" before CDate. Any text that
-        ' cannot be converted, including Nothing (whose Length throws), ends as the not-set date.
+        ' ISO text such as "2005-10-01" is built from its year, month and day fields; other text
+        ' goes to CDate. Any text that cannot be converted, including Nothing (whose Length
+        ' throws), ends as the not-set date.
         If (value.Length = 10) AndAlso (value.Substring(4, 1) = "-" And value.Substring(7, 1) = "-") Then
-          value = value.Substring(8, 2) & "/" & value.Substring(5, 2) & "/" & value.Substring(0, 4)
+          m_Date = New Date(CInt(value.Substring(0, 4)), CInt(value.Substring(5, 2)), CInt(value.Substring(8, 2)))
+        Else
+          m_Date = CDate(value)
         End If
-        m_Date = CDate(value)
       Catch
         m_Date = Invalid
       End Try
