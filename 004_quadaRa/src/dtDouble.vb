@@ -34,9 +34,9 @@ Public Class dtDouble
   Public Overrides WriteOnly Property ValueFromString() As String
     Set(ByVal value As String)
       Try
-        ' CDbl reads with the current culture, and text that cannot be converted is ignored, so
-        ' the previous value is kept.
-        m_Dble = CDbl(value)
+        ' The text is read with the invariant culture, matching ToString, and text that cannot
+        ' be converted is ignored, so the previous value is kept.
+        m_Dble = Double.Parse(value, System.Globalization.CultureInfo.InvariantCulture)
       Catch ex As Exception
       End Try
     End Set
