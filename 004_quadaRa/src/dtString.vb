@@ -135,15 +135,15 @@ Public Class dtString
                 Dim Upper As Boolean = True
                 ' The first character is upper-cased. After that, a character is upper-cased only
                 ' when hasFullStop finds a full stop followed by nothing but spaces in the text
-                ' before the previous character. For example, "ab. cd" becomes "Ab. Cd" because
-                ' "ab." is checked when choosing the case of "c".
+                ' up to and including the previous character. For example, "ab. cd" becomes
+                ' "Ab. Cd" because "ab. " is checked when choosing the case of "c".
                 For i = 0 To (Text.Length - 1)
                     If Upper Then
                         Res &= Text.Substring(i, 1).ToUpper
                     Else
                         Res &= Text.Substring(i, 1).ToLower
                     End If
-                    Upper = hasFullStop(Text, i)
+                    Upper = hasFullStop(Text, i + 1)
                 Next
             Case StringCase.Title
                 ' StrConv proper case capitalises the first letter of each word and lower-cases
@@ -170,7 +170,7 @@ Public Class dtString
     '
     Private Shared Function hasFullStop(ByVal Text As String, ByVal pos As Integer) As Boolean
         '
-        If (pos > 2) Then
+        If (pos > 0) Then
             Dim str As String = Text.Substring(0, pos)
             Dim i As Integer = InStrRev(str, ".")
             If i > 0 Then
