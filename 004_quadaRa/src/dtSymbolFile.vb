@@ -50,8 +50,13 @@ Public Class dtSymbolFile
     Public Overrides WriteOnly Property ValueFromString() As String
         '
         Set(ByVal Value As String)
-            ' Stores the text untrimmed and leaves the cached Exists flag as it was.
+            ' Stores the text untrimmed and refreshes the cached Exists flag for it.
             m_text = Value
+            If Trim(m_text) <> "" Then
+                m_Exists = (Dir(Trim(m_text)) <> "")
+            Else
+                m_Exists = True
+            End If
         End Set
         '
     End Property
