@@ -56,8 +56,8 @@ Public Class dtURL
         End Get
         Set(ByVal Value As String)
             If Value Is Nothing Then Value = ""
+            If Value <> "" AndAlso Not Value.EndsWith("\") AndAlso Not Value.EndsWith("/") Then Value &= "\"
             mBase = Value
-            If Not Value.EndsWith("\") Then Value &= "\"
         End Set
     End Property
     '
