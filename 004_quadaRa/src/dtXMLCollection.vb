@@ -18,10 +18,17 @@ Public Class dtXMLCollection
         mCollection.Add(File, Key)
     End Sub '(Add)
     Public Overloads Sub Add(ByVal File As iXMLItem, ByVal Key As String, ByVal Before As iXMLItem)
-        mCollection.Add(File, Key, Before)
+        mCollection.Add(File, Key, PositionOf(Before))
     End Sub '(Add)
+    Private Function PositionOf(ByVal Target As iXMLItem) As Object
+        If Target Is Nothing Then Return Nothing
+        For i As Integer = 1 To mCollection.Count
+            If mCollection.Item(i) Is Target Then Return i
+        Next
+        Throw New ArgumentException("Item is not in the collection.")
+    End Function '(PositionOf)
     Public Overloads Sub Add(ByVal File As iXMLItem, ByVal Key As String, ByVal Before As iXMLItem, ByVal After As iXMLItem)
-        mCollection.Add(File, Key, Before, After)
+        mCollection.Add(File, Key, PositionOf(Before), PositionOf(After))
     End Sub '(Add)
     
     '
