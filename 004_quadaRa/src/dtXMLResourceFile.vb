@@ -193,12 +193,13 @@ Public Class dtXMLResourceFile
         Dim FileDetails As New dtFile(FullName)
         If FileDetails.Exists Then
             Try
-                Dim reader As New XmlTextReader(FullName)
+                Using reader As New XmlTextReader(FullName)
                 ' With no resolver, the reader does not fetch external DTDs or entities named
                 ' in the file.
                 reader.XmlResolver = Nothing
                 doc.Load(reader)
                 reader.Close()
+                End Using
             Catch ex As Exception
                 Msg.FileErr("ResourceFile", "Unable to read " & mFileName & " file", ex)
                 Exit Function
