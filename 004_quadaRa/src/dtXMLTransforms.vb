@@ -52,10 +52,11 @@ Public Class dtXMLTransforms
                 If SH.GetSaveAsFileName(OutFile, Filter, "") Then
                     ' Transform the Xml document to the requested
                     ' target (the HTML file).
+                    Dim writer As System.IO.StreamWriter = Nothing
                     Try
                         Dim xslt As New System.Xml.Xsl.XslTransform
                         xslt.Load(SH.FileName)
-                        Dim writer As New System.IO.StreamWriter(OutFile)
+                        writer = New System.IO.StreamWriter(OutFile)
                         ' No arguments or resolver are passed to the stylesheet. The input
                         ' file is parsed as an XPathDocument and the result goes straight to
                         ' the output file.
@@ -63,6 +64,7 @@ Public Class dtXMLTransforms
                         writer.Close()
                         Functions.Msg.ProgMsg("XSLT Transform complete", "File created" & vbCrLf & OutFile, MsgBoxStyle.OkOnly)
                     Catch ex As Exception
+                        If Not writer Is Nothing Then writer.Close()
                         Functions.Msg.FileErr("XSLT Transform", "Unable to create output", ex)
                     End Try
 
