@@ -154,6 +154,7 @@ Public Class ep
       .FindForm.ResumeLayout(True)
     End With
     EF.ShowDialog()
+    EF.Dispose()
     ' So objects get recreated and set from new config
     epTitle = Nothing
     epLabelColor = Nothing
