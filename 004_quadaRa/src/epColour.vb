@@ -142,7 +142,7 @@ Public Class epColour
     ''' returns the starting colour unchanged.
     ''' </summary>
     Private Function GetColour(ByVal m_Colour As Color) As Color
-        Dim W As New ColorDialog
+        Using W As New ColorDialog
         With W
             .AllowFullOpen = True
             .ShowHelp = True
@@ -152,6 +152,7 @@ Public Class epColour
             .ShowDialog()
             Return .Color
         End With
+        End Using
     End Function
 
     Private Sub mTextBox2_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTextBox2.DoubleClick
