@@ -133,7 +133,7 @@ Public Class epPassword
             Me.HasChanged = False
             Me.mTextBoxRight.Font = ep.NormalFont
         End If
-        SetPanelHeight()
+        mTextBoxRight.Height = PanelHeight
         ' Refreshes the tooltip so it matches the new changed state.
         Me.Status = ""
     End Sub
