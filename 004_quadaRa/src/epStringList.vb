@@ -129,7 +129,7 @@ Public Class epStringList
                 If Not (Values(A) Is Nothing) Then
                     .Items.Add(Values(A))
                     If (.Text) = Values(A) Then
-                        Default_ = A
+                        Default_ = .Items.Count - 1
                     End If
                 End If
             Next
@@ -365,5 +365,10 @@ Public Class epStringList
     ''' </summary>
     Private Sub epStringList_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         mComboRight.Select(0, 0)
+    End Sub
+
+    Private Sub epStringList_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If Not (mEditToolTip Is Nothing) Then mEditToolTip.Dispose()
+        mEditToolTip = Nothing
     End Sub
 End Class
