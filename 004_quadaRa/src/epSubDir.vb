@@ -142,6 +142,7 @@ Public Class epSubDir
         If noInput Then
             mTextBoxRight.Text = ""
             Status = "Base Directory must be defined before sub directory"
+            Me.Status = Status
             Exit Sub
         Else
             Dim sd As dtSubDir
@@ -182,7 +183,7 @@ Public Class epSubDir
             mTextBoxRight.Font = ep.NormalFont
         End If
 
-        ' The local Status is copied to the panel's Status property only on this path.
+        ' The local Status is copied to the panel's Status property.
         Me.Status = Status
     End Sub
     Private Sub PictureBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox.Click
@@ -223,6 +224,7 @@ Public Class epSubDir
         End With
 
         path = Dialog.SelectedPath
+        Dialog.Dispose()
         path = Functions.URL.ToRelAddr(path, dtSubDir.Base)
 
         mTextBoxRight.Text = quadaRa.Functions.URL.ConvertForwardSlash(path)

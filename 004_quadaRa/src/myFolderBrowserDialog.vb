@@ -38,6 +38,10 @@ Public Class myFolderBrowserDialog
 		Dialog.ShowDialog()
 	End Sub
 
+	Public Sub Dispose()
+		Dialog.Dispose()
+	End Sub
+
 	Public Property RootFolder() As Environment.SpecialFolder
 		Get
 			RootFolder = Dialog.RootFolder
