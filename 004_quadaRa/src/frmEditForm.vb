@@ -180,7 +180,7 @@ Public Class frmEditForm
                 ScrollDirection = True
             End If
 
-            Dim ctl As Control = Panel3.GetChildAtPoint(New Point(LocalPoint.X, LocalPoint.Y + Pixels))
+            Dim ctl As Control = Panel3.GetChildAtPoint(Panel3.PointToClient(New Point(ThisPoint.X, ThisPoint.Y + Pixels)))
 
             If ctl IsNot Nothing Then
                 Dim SelectedTabIndex As Integer = ctl.TabIndex
