@@ -43,7 +43,7 @@ Public Class frmFreeRegistration
 
         ' The whole label text, from index 0 to its length, becomes one link whose data is the
         ' mailto address with the subject and body appended after the product name and version.
-        LinkLabel1.Links.Add(0, Len(LinkLabel1.Text), "mailto:registration@vendorco.example" & " ?subject=Free Registration, " & prodName & ", " & prodVersion & "&body=" & sBody)
+        LinkLabel1.Links.Add(0, Len(LinkLabel1.Text), "mailto:registration@vendorco.example" & "?subject=Free Registration, " & prodName & ", " & prodVersion & "&body=" & sBody)
         ' Add a Link covering the web address.
         LinkLabel2.Links.Add(9, 27, "www.vendorco.example")
 
