@@ -99,9 +99,8 @@ Partial Public Class frmProcessViewer
             Dim lvi As New ListViewItem
 
             ' All placeholders are added before any property is read, so a row always has 20
-            ' cells. When a read throws, that cell and all later cells stay empty. For example, if
-            ' pr.Handle throws, BasePriority is filled but Id is not, and selecting that row makes
-            ' Integer.Parse fail in the detail methods, which leaves both lists empty.
+            ' cells. Id is read first, so the detail methods can always find the process. When a
+            ' later read throws, that cell and all later cells other than Id stay empty.
             Try
                 Dim i As Integer
                 ' 19 sub-items plus the item's own Text give the 20 columns added above.
@@ -110,6 +109,7 @@ Partial Public Class frmProcessViewer
                 Next
 
                 lvi.Text = pr.ProcessName
+                lvi.SubItems(4).Text = pr.Id.ToString
                 lvi.SubItems(1).Text = pr.BasePriority.ToString
                 lvi.SubItems(2).Text = pr.Handle.ToString
                 lvi.SubItems(3).Text = pr.HandleCount.ToString
@@ -135,6 +135,7 @@ Partial Public Class frmProcessViewer
             ' The row is added even when the Try failed part way, so every process at least
             ' appears, by name unless it ended before its name was read.
             ListView1.Items.Add(lvi)
+            pr.Dispose()
         Next
         LVFunctions.SetColWidths(ListView1)
         ListView1.EndUpdate()
@@ -270,8 +271,8 @@ Partial Public Class frmProcessViewer
 
                 ' Get all File FileVerionInfo values 
                 Dim FV As FileVersionInfo = pm.FileVersionInfo
-                ' Here the row is added inside the Try. A module whose version fields fail to read
-                ' is therefore left out entirely, instead of shown with empty cells. An exception
+                ' As in DisplayProcesses, the row is added after the Try, so a module whose version
+                ' fields fail to read is shown with empty cells. An exception
                 ' from pm.FileVersionInfo itself falls to the outer Catch and ends the whole list.
                 Try
                     Dim i As Integer
@@ -288,9 +289,9 @@ Partial Public Class frmProcessViewer
                     lvi.SubItems(7).Text = FV.OriginalFilename.ToString
                     lvi.SubItems(8).Text = FV.ProductName.ToString
                     lvi.SubItems(9).Text = FV.CompanyName.ToString
-                    ListView3.Items.Add(lvi)
                 Catch ex As Exception
                 End Try
+                ListView3.Items.Add(lvi)
 
             Next
             LVFunctions.SetColWidths(ListView3)
