@@ -51,7 +51,7 @@ Public Class frmXMLTransform
             chkAllRecords.Enabled = False
         Else
             chkSelection.Enabled = mSelectionFileName.Exists
-            chkSelection.Checked = True
+            chkSelection.Checked = mSelectionFileName.Exists
         End If
         mXSLTFolder = XSLTFolder
         mDirectory = New dtDirectory(mFilename.FileDirectory)
@@ -141,6 +141,7 @@ Public Class frmXMLTransform
                 outfile = mDir & mPrefix.Value & XSLTFile.NameWithoutExt & ".html"
                 ' Each stylesheet has its own Try, so a failing load or transform is reported and
                 ' the loop goes on to the next ticked row.
+                output = Nothing
                 Try
                     xslTran = New XslTransform
                     xslTran.Load(resultpath)
@@ -159,6 +160,8 @@ Public Class frmXMLTransform
                     ok += 1
                 Catch ex As Exception
                     Msg.FileErr("XSLT Transform", "Unable to create output", ex)
+                Finally
+                    If Not output Is Nothing Then output.Close()
                 End Try
             End If
         Next
