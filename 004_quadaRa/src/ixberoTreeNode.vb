@@ -480,6 +480,15 @@ Public Class ixberoTreeNode
             mDragNode = Nothing
             'Cannot drop this node
         End If
+        ' Dropping a node onto one of its own descendants is refused as well.
+        Dim Ancestor As TreeNode = Node
+        Do While Not Ancestor Is Nothing
+            If Ancestor Is mDragNode Then
+                mDragNode = Nothing
+                Exit Do
+            End If
+            Ancestor = Ancestor.Parent
+        Loop
         If mDragNode Is Nothing Then
             Return False
         End If
