@@ -506,9 +506,8 @@ Partial Public Class WebTree
         Dim node As TreeNode
 
         For Each node In top.Nodes
-            ' Nodes whose path occurs within Tnode's path (Tnode itself and its ancestors) are
-            ' walked into; every other branch is reset.
-            If InStr(Tnode.FullPath, node.FullPath, CompareMethod.Text) > 0 Then
+            ' Tnode itself and its ancestors are walked into; every other branch is reset.
+            If String.Compare(Tnode.FullPath, node.FullPath, True) = 0 OrElse Tnode.FullPath.StartsWith(node.FullPath & TV.PathSeparator, StringComparison.OrdinalIgnoreCase) Then
                 RemoveSubDirs(Tnode, node)
             Else
                 ' Folders already read and found empty are left as they are, file nodes are never
@@ -824,6 +823,7 @@ Partial Public Class WebTree
                     ProgServices.MouseNormal()
 
                 Catch Error1
+                    ProgServices.MouseNormal()
                     Functions.Msg.FileErr("Edit File", "Error occured trying to invoke another application", Error1)
 
                 End Try
