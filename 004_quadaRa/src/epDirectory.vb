@@ -136,6 +136,7 @@ Public Class epDirectory
             .Showdialog()
             mTextBoxRight.Text = .SelectedPath
         End With
+        W.Dispose()
     End Sub
 
     Private Sub mTextBoxRight_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTextBoxRight.DoubleClick
