@@ -45,10 +45,11 @@ Public Class dtSingle
     '
     Public Overrides WriteOnly Property ValueFromString() As String
         Set(ByVal Value As String)
-            ' Text that CSng cannot convert leaves the current value unchanged. The bad text is
-            ' logged and the user hears a beep instead of getting an exception.
+            ' The text is read with the invariant culture, matching ToString. Text that cannot be
+            ' converted leaves the current value unchanged. The bad text is logged and the user
+            ' hears a beep instead of getting an exception.
             Try
-                m_Sngle = CSng(Value)
+                m_Sngle = Single.Parse(Value, System.Globalization.CultureInfo.InvariantCulture)
             Catch
                 LogFile.Write("Sngle ValueFromSTring - Invalid value " & Value)
                 Beep()
