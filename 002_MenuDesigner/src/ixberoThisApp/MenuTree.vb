@@ -344,7 +344,7 @@ Namespace ixberoThisApp
             PrintLine(FileNo, "<pre>")
             PrintTree(FileNo, File, RootNode, OutOpt.WebPage)
             PrintLine(FileNo, "</pre>")
-            PrintLine(FileNo, quadaRa.HTML.WriteTail(quadaRa.ProgServices.DateStamp))
+            PrintLine(FileNo, quadaRa.HTML.WriteTail(quadaRa.ProgServices.DateStamp & "</strong>"))
         End Sub
 
 
