@@ -375,6 +375,11 @@ Public Class FileAndTreeTests
             Tree.DropAtPoint(Folder, New String() {Dir & "news.html", Dir & "about.html"}, False)
             Assert.Equal("Latest News", Folder.Nodes(2).Text)
             Assert.Equal(4, Folder.Nodes.Count)
+            ' A folder dragged into its own branch stays where it is, branch and all.
+            GetType(MenuTree).GetField("DragNode", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Tree, Folder)
+            Tree.DragMenuNode(CType(Folder.Nodes(0), MenuNode), False)
+            Assert.Same(Tree, Folder.TreeView)
+            Assert.Equal(4, Folder.Nodes.Count)
             Assert.Empty(Boxes.Shown)
             Click(Main, "File", "Save")
             Click(Main, "File", "Close")
@@ -416,11 +421,13 @@ Public Class FileAndTreeTests
         Using Boxes As New BoxCloser, Main As New frmMain(Site & "/MENU.html")
             Main.Show()
             Dim Tree As MenuTree = TreeOf(Main)
+            CType(Tree.RootNode.FirstNode, MenuNode).MouseOverText = "say ""hi"""
             Click(Main, "File", "Generate Menu Files")
             Dim Page As String = System.IO.File.ReadAllText(Tree.MenuProperties.WebDirectory & Tree.MenuProperties.GenMenuFileName)
             Assert.Contains("treeData.add(new RootNode(", Page)
             Assert.Contains("""Menu Style""", Page)
             Assert.Contains("indexmenustyle.htm", Page)
+            Assert.Contains("say \""hi\""", Page)
             Assert.DoesNotContain("#STATUS BAR TEXT", Page)
             Click(Main, "File", "Close")
         End Using

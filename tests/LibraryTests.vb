@@ -259,6 +259,17 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
+    Public Sub CompressKeepsWordsOperatorsAndQuotes()
+        Dim File As String = NewFolder() & "/menu.html"
+        System.IO.File.WriteAllText(File, "<p>Menu <b>Designer</b> here</p>" & vbCrLf & "x = a - -b;" & vbCrLf & "s = '")
+        quadaRa.HTMLfile.Compress(File)
+        Dim Text As String = System.IO.File.ReadAllText(File)
+        Assert.Contains("Menu <b>Designer</b> here", Text)
+        Assert.Contains("a- -b;", Text)
+        Assert.EndsWith("s='", Text.TrimEnd())
+    End Sub
+
+    <Fact>
     Public Sub LeftRightPlacesTextAtBothEnds()
         Assert.Equal("AB      CD", LeftRight.getLeftRight("AB", "CD", 10))
         Dim Line1 As String = "", Line2 As String = ""
@@ -372,6 +383,10 @@ Public Class LibraryTests
             Back.ValueFromString = "not a date"
             Assert.Equal("Not Set", Back.DMMMYYYY)
             Back.FromString = D.ToString
+            Assert.Equal(D.Value, Back.Value)
+            ' ISO text reads the same where date text is month first.
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Back.ValueFromString = D.XMLDate
             Assert.Equal(D.Value, Back.Value)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
