@@ -600,15 +600,15 @@ Public Class dtFile
         ' Only a node whose name matches is read; its item text goes through ValueFromString. On a
         ' mismatch the tag error is reported and the path is unchanged.
         If XMLNode.Name = ElementName Then
-            Dim fName As String = selvoVia.GetItem(XMLNode)
+            Dim fName As String = XMLFunctions.GetItem(XMLNode)
             ValueFromString = fName
         Else
-            selvoVia.XMLTagError(XMLNode.Name, ElementName)
+            XMLFunctions.XMLTagError(XMLNode.Name, ElementName)
         End If
     End Sub
     Public Sub WriteXML(ByVal doc As System.Xml.XmlDocument, ByVal owner As System.Xml.XmlElement) Implements iXMLItem.WriteXML
         ' An element named ElementName holding the path is appended to owner, as ReadXML reads it.
-        selvoVia.AddOptionalItem(ElementName, ToString, doc, owner)
+        XMLFunctions.AddOptionalItem(ElementName, ToString, doc, owner)
     End Sub
 
 End Class

@@ -154,7 +154,7 @@ Public Class dtXMLResourceFile
                                     rf_Node = (Res_Node.ChildNodes().Item(i))
                                     item_Node = GetNode(rf_Node, "Item")
                                     main_text_Node = GetNode(item_Node, "text")
-                                    rf_text = selvoVia.GetItem(main_text_Node)
+                                    rf_text = XMLFunctions.GetItem(main_text_Node)
                                     ' Texts starting with "[" or "<CONTROL" are left out of
                                     ' the list, yet such a text can still become the default
                                     ' below.
@@ -163,7 +163,7 @@ Public Class dtXMLResourceFile
                                     End If
                                     frames_Node = GetNode(item_Node, "IsDefault")
                                     If Not frames_Node Is Nothing Then
-                                        If selvoVia.GetItem(frames_Node) = "True" Then
+                                        If XMLFunctions.GetItem(frames_Node) = "True" Then
                                             DefaultString = rf_text
                                         End If
                                     End If

@@ -88,7 +88,7 @@ Public Class dtXMLTransforms
                 For i = 0 To XMLNode.ChildNodes.Count - 1
                     Dim Node As XmlNode = XMLNode.ChildNodes().Item(i)
                     Dim name As String = Node.Name
-                    Dim Value As String = selvoVia.GetItem(Node)
+                    Dim Value As String = XMLFunctions.GetItem(Node)
                     Select Case LCase(name)
                         Case "userxsltfolder"
                             mXSLTUserFolder.Value = Value
@@ -96,13 +96,13 @@ Public Class dtXMLTransforms
                             mPrefix.Value = Value
                         Case Else
                             ' unidentified TAG:
-                            selvoVia.XMLTagError(name, elementname & " tag")
+                            XMLFunctions.XMLTagError(name, elementname & " tag")
                     End Select
                 Next i
             End If
         Else
             ' tag appears in wrong node!!
-            selvoVia.XMLTagError(XMLNode.Name, elementname)
+            XMLFunctions.XMLTagError(XMLNode.Name, elementname)
         End If
     End Sub
 
@@ -113,7 +113,7 @@ Public Class dtXMLTransforms
     Public Sub WriteXML(ByVal doc As XmlDocument, ByVal owner As XmlElement)
         Dim Node As XmlElement = doc.CreateElement(elementname)
         owner.AppendChild(Node)
-        selvoVia.AddOptionalItem("UserXSLTFolder", mXSLTUserFolder.ToString, doc, Node)
-        selvoVia.AddOptionalItem("Prefix", mPrefix.ToString, doc, Node)
+        XMLFunctions.AddOptionalItem("UserXSLTFolder", mXSLTUserFolder.ToString, doc, Node)
+        XMLFunctions.AddOptionalItem("Prefix", mPrefix.ToString, doc, Node)
     End Sub
 End Class

@@ -5,7 +5,7 @@ Imports System.Xml
 ''' ToXML and FromXML escape and unescape characters in strings. The tag error routines report
 ''' structure problems through the program's message routine.
 ''' </summary>
-Public Class selvoVia
+Public Class XMLFunctions
     Public Shared Sub AddItem(ByVal Name As String, ByVal Value As String, ByVal doc As XmlDocument, ByVal element As XmlElement)
         Dim s As XmlElement
         s = doc.CreateElement(Name)
