@@ -420,7 +420,7 @@ Public Class epHeading
     ''' <summary>
     ''' Walks the parent's controls from the highest index down. Example: this level 2 heading at
     ''' index 5, value panels (level 0) at 4 and 3, and a level 2 heading at 2. Indexes above 5 are
-    ''' skipped, State flips at 5, HidePanel is set on 4 and 3, and the walk stops at 2. Deeper
+    ''' skipped, State flips at 5, ShowPanel is set on 4 and 3, and the walk stops at 2. Deeper
     ''' headings are switched too and do not stop the walk, while controls that are not epPanel fail
     ''' the cast and are passed over.
     ''' </summary>
@@ -443,9 +443,9 @@ Public Class epHeading
                     Try
                         epCtl = CType(ctl, epPanel)
                         If epCtl.mHeadLevel <> 0 AndAlso epCtl.mHeadLevel <= HeadingLevel Then Exit For
-                        ' Each later panel is hidden exactly when the newly flipped State equals
-                        ' Close.
-                        epCtl.HidePanel = State = ep.Button.Close
+                        ' Each later panel is shown exactly when the newly flipped State equals
+                        ' Close, that is when the section is now open.
+                        epCtl.ShowPanel = State = ep.Button.Close
                     Catch
                     End Try
 

@@ -403,7 +403,7 @@ Public Class epPanel
     'Make false if panel is applicable at certain times only.
     Private mVisible As Boolean = True
     ''' <summary>
-    ''' Records the requested visibility in mVisible, so HidePanel cannot show a panel that was
+    ''' Records the requested visibility in mVisible, so ShowPanel cannot show a panel that was
     ''' deliberately hidden through this property.
     ''' </summary>
     Public Shadows Property Visible() As Boolean
@@ -421,7 +421,7 @@ Public Class epPanel
     ''' The getter reports the actual base visibility. The setter writes the value to the base
     ''' visibility as given, and only while mVisible is True.
     ''' </summary>
-    Friend Overloads Property HidePanel() As Boolean
+    Friend Overloads Property ShowPanel() As Boolean
         Get
             Return MyBase.Visible
         End Get
