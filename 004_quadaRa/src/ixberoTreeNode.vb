@@ -247,6 +247,16 @@ Public Class ixberoTreeNode
     ''' Walks both subtrees in step and copies each old node's expanded or collapsed state to
     ''' its clone, child by child.
     ''' </summary>
+    ''' <summary>
+    ''' True when Node is Branch itself or lies anywhere below it.
+    ''' </summary>
+    Shared Function IsInBranch(ByVal Node As TreeNode, ByVal Branch As TreeNode) As Boolean
+        Do While Not Node Is Nothing
+            If Node Is Branch Then Return True
+            Node = Node.Parent
+        Loop
+        Return False
+    End Function
     Shared Sub SetExpand(ByVal OldNode As TreeNode, ByVal NewNode As TreeNode)
         Dim a As Integer
 
@@ -481,14 +491,7 @@ Public Class ixberoTreeNode
             'Cannot drop this node
         End If
         ' Dropping a node onto one of its own descendants is refused as well.
-        Dim Ancestor As TreeNode = Node
-        Do While Not Ancestor Is Nothing
-            If Ancestor Is mDragNode Then
-                mDragNode = Nothing
-                Exit Do
-            End If
-            Ancestor = Ancestor.Parent
-        Loop
+        If IsInBranch(Node, mDragNode) Then mDragNode = Nothing
         If mDragNode Is Nothing Then
             Return False
         End If

@@ -1174,11 +1174,7 @@ Namespace ixberoThisApp
             If FinalNode IsNot Nothing Then
                 If DropedNode IsNot Nothing Then
                     ' A node moved onto itself or into its own branch would vanish with the branch.
-                    Dim Ancestor As TreeNode = FinalNode
-                    Do While Ancestor IsNot Nothing AndAlso Ancestor IsNot DropedNode
-                        Ancestor = Ancestor.Parent
-                    Loop
-                    If Ancestor Is Nothing OrElse (Copy AndAlso DropedNode IsNot FinalNode) Then
+                    If Not ixberoTreeNode.IsInBranch(FinalNode, DropedNode) OrElse (Copy AndAlso DropedNode IsNot FinalNode) Then
                         If Not DropedNode.NodeType = MenuNode.MenuNodeType.Root Then
                             DropNode = True
                             BeginUpdate()
