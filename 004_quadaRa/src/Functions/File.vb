@@ -226,8 +226,9 @@ Public Class File
         Dim B As Byte
         Dim r As System.IO.BinaryReader
 
-        ' Files and subfolders are visited only when Dir returns a name for Folder\*.*.
-        Filename = Dir(Folder & "\*.*")
+        ' Files and subfolders are visited only when Dir returns a file or folder name for
+        ' Folder\*.*, so a folder that holds only subfolders is still packed.
+        Filename = Dir(Folder & "\*.*", FileAttribute.Directory)
         If Filename <> "" Then
             Files = System.IO.Directory.GetFiles(Folder)
             For I = Files.GetLowerBound(0) To Files.GetUpperBound(0)
