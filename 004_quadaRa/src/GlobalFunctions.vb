@@ -251,7 +251,7 @@ Public Class dtFile
     End Property
     Public ReadOnly Property Filter() As String
         Get
-            Functions.File.Filter("File", m_Ext1, m_Ext2)
+            Return Functions.File.Filter("File", m_Ext1, m_Ext2)
         End Get
     End Property
 
