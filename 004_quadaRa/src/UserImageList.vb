@@ -28,14 +28,14 @@ Public Class UserImageList
         End While
     End Sub
     ''' <summary>
-    ''' Appends the image and then its name, so positions stay in step; any failure to read the
-    ''' file returns False.
+    ''' Appends the name and then its image, so positions stay in step; any failure to read the
+    ''' file, or a name already loaded, returns False and adds nothing.
     ''' </summary>
     Private Function Add(ByVal FileName As String) As Boolean
         Try
             Dim Img As System.Drawing.Image = System.Drawing.Image.FromFile(FileName.Replace("\", "/"))
-            mImageList.Images.Add(Img)
             mFileNames.Add(FileName, FileName)
+            mImageList.Images.Add(Img)
             Add = True
         Catch
             Add = False
