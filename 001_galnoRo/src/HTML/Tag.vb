@@ -19,10 +19,10 @@ Public Class Tag
 	''' </summary>
 	Private m_Name As String
 	''' <summary>
-	''' The setter removes at most one "&lt;" from the front, then one "&gt;" and then one backslash
-	''' from the end. It turns tabs and line breaks into spaces, cuts at the first space and
-	''' upper-cases what is left. Example: "&lt;a href=x&gt;" becomes "a href=x&gt;", then "a
-	''' href=x"; the space at position 2 leaves "a", which is stored as "A". The getter returns that
+	''' The setter removes at most one "&lt;" and one "/" from the front, then one "&gt;" and then one
+	''' slash or backslash from the end. It turns tabs and line breaks into spaces, cuts at the first
+	''' space and upper-cases what is left. Example: "&lt;a href=x&gt;" becomes "a href=x&gt;", then
+	''' "a href=x"; the space at position 2 leaves "a", which is stored as "A". The getter returns that
 	''' stored form, never the text that was assigned.
 	''' </summary>
 	Public Property Name() As String
@@ -35,16 +35,18 @@ Public Class Tag
 			If Mid(Value, 1, 1) = "<" Then
 				Value = Mid(Value, 2)
 			End If
+			' The "/" of an end tag goes too, so "</p>" is stored as "P".
+			If Mid(Value, 1, 1) = "/" Then
+				Value = Mid(Value, 2)
+			End If
 			' The ">" is removed before the backslash test so that the test sees the backslash:
 			' "br\>" becomes "br\" and then "br". If Value is empty at either of these end
 			' checks, as it is for "", "<" or ">", Right returns "" and nothing is removed.
 			If Right(Value, 1) = ">" Then
 				Value = Mid(Value, 1, Len(Value) - 1)
 			End If
-			' Only a backslash is stripped; a forward slash stays. So "<br/>" stores "BR/" and
-			' "</p>" stores "/P", and neither matches an entry in HTMLTags.Tags. That leaves Valid
-			' False and Type Unknown.
-			If Right(Value, 1) = "\" Then
+			' A closing slash, forward or backward, is stripped, so "<br/>" stores "BR".
+			If Right(Value, 1) = "\" Or Right(Value, 1) = "/" Then
 				Value = Mid(Value, 1, Len(Value) - 1)
 			End If
 			' Tabs, carriage returns and line feeds become spaces so that the single search for a
