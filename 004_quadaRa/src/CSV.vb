@@ -271,8 +271,9 @@ Public Class CSV
     w = NextItem(m_Line)
     If w = "" Then Return s
     Try
-      ' On a failed conversion the result is never assigned, so the function returns 0.
-      GetSingle = CSng(w)
+      ' Read with the invariant culture, as CodeSingle's Str$ writes. On a failed conversion the
+      ' result is never assigned, so the function returns 0.
+      GetSingle = Single.Parse(w, System.Globalization.CultureInfo.InvariantCulture)
     Catch
       If ErrNo = 0 Then
         m_err = "CSV Error reading Single real value (" & w & ")"
