@@ -59,7 +59,7 @@ Public Class Crypto
         End Sub
     End Class
 
-    Private CryptoService As System.Security.Cryptography.SymmetricAlgorithm
+    Private CryptoService As System.Security.Cryptography.SymmetricAlgorithm = New System.Security.Cryptography.RijndaelManaged
     Private mErrorMsg As String
     Public Event evError As CryptoErrorEventHandler
     Public Event evMessage As CryptoMsgEventHandler
@@ -305,6 +305,8 @@ Public Class Crypto
             Dim err As New CryptoErrorEventArgs(e)
             OnError(err)
             mErrorMsg = e.Message
+            ' Without the key the provider's own random key would be used, which nothing can undo.
+            Throw
         End Try
 
     End Sub
@@ -429,6 +431,7 @@ Public Class Crypto
             Dim err As New CryptoErrorEventArgs(e)
             OnError(err)
             mErrorMsg = e.Message
+            Return False
         Finally
             Try
                 sOldStream.Close()
