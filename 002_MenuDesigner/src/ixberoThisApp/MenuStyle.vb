@@ -348,6 +348,7 @@ Public Class MenuStyle
                 Msg.FileErr("Image Error", "Unable to load Background image", ex)
             End Try
         Else
+            mMenuTree.BackgroundImage = Nothing
             mMenuTree.BackColor = mColoursBackground.Value
         End If
     End Sub
