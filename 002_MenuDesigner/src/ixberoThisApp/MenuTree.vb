@@ -916,11 +916,14 @@ Namespace ixberoThisApp
                 If p > 0 Then
                     s = Mid(Line, p + 9)
                     p = InStr(1, s, Chr(34) & ">", CompareMethod.Text)
+                    ' A link line a web tool rewrote into another form is passed over.
+                    If p = 0 Then Continue Do
                     Curr = Trim(Mid(s, 1, p - 1))
                     If NoSubDirs <> 0 Then Curr = CorrectRef(Curr, NoSubDirs, SubDirs)
                     Curr = quadaRa.Functions.URL.ConvertBackSlash(Curr)
                     s = Mid(s, p + 2)
                     p = InStr(1, s, "<", CompareMethod.Text)
+                    If p = 0 Then Continue Do
                     Old = Trim(Mid(s, 1, p - 1))
                     Old = quadaRa.Functions.URL.ConvertBackSlash(Old)
                     If Old <> Curr Then
@@ -1606,7 +1609,7 @@ Namespace ixberoThisApp
                 Line = SubTexT(Line, "#STATUS BAR TEXT", StatusVal)
                 If IncludeWhole Then Line = SubTexT(Line, "// MAKE WHOLE WINDOW", "   if (self != top) top.location = self.location;")
                 If Not (Text = "") Then
-                    Line = SubTexT(Line, "// HEADING INFORMATION", "outputFrame.write(" & Chr(34) & Text & Chr(34) & ")")
+                    Line = SubTexT(Line, "// HEADING INFORMATION", "outputFrame.write(" & Chr(34) & Replace(Replace(Text, "\", "\\"), Chr(34), "\" & Chr(34)) & Chr(34) & ")")
                 End If
                 Line = SubTexT(Line, "<title>TITLE of FRAME</title>", "<title>" & StatusVal & "</title>")
                 Line = SubTexT(Line, "<TITLE>Menu Designer</TITLE>", "<TITLE>" & StatusVal & "</TITLE>")
