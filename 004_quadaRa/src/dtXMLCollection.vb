@@ -28,7 +28,8 @@ Public Class dtXMLCollection
         Throw New ArgumentException("Item is not in the collection.")
     End Function '(PositionOf)
     Public Overloads Sub Add(ByVal File As iXMLItem, ByVal Key As String, ByVal Before As iXMLItem, ByVal After As iXMLItem)
-        mCollection.Add(File, Key, PositionOf(Before), PositionOf(After))
+        ' The Collection takes only one position: Before when given, else After.
+        mCollection.Add(File, Key, PositionOf(Before), If(Before Is Nothing, PositionOf(After), Nothing))
     End Sub '(Add)
     
     '
