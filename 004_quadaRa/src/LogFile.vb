@@ -13,7 +13,7 @@ Public Class LogFile
 
 	''' <summary>
 	''' Phase of the writer thread: Start until the GeneralLogFile has been created, then Writing.
-	''' StartThread waits for Writing before it returns.
+	''' StartThread waits for Writing, or for the thread to end, before it returns.
 	''' </summary>
 	Private Enum InternalAction
 		Start
@@ -108,14 +108,14 @@ Public Class LogFile
 
 	''' <summary>
 	''' Polls every 100 ms until WriteLogFile has created the log and switched mInternalAction to
-	''' Writing.
+	''' Writing, or has ended on an error.
 	''' </summary>
 	Private Shared Sub StartThread()
 		t = New Thread(AddressOf WriteLogFile)
 		t.Name = mLogName
 		t.Start()
-		' Wait until started
-		While mInternalAction <> InternalAction.Writing
+		' Wait until started, or until the thread has ended on an error
+		While mInternalAction <> InternalAction.Writing AndAlso t.IsAlive
 			Thread.Sleep(100)
 		End While
 	End Sub
@@ -192,10 +192,11 @@ Public Class LogFile
 	''' </summary>
 	Public Shared Sub ViewLogFile()
 		mUserAction = UserAction.ViewLogFile
-		While mUserAction = UserAction.ViewLogFile
+		While mUserAction = UserAction.ViewLogFile AndAlso t.IsAlive
 			Thread.Sleep(100)
 		End While
-		mLog.ViewLogFile(mViewText)
+		' A writer that ended on an error before creating the log has nothing to show.
+		If mLog IsNot Nothing Then mLog.ViewLogFile(mViewText)
 	End Sub
 
 	''' <summary>
