@@ -272,7 +272,9 @@ Public Class FileAndTreeTests
     Public Sub OpeningFollowsLinksRenamedInTheDesignFile()
         Dim Site As String = SampleSite()
         Dim Text As String = System.IO.File.ReadAllText(Site & "/MENU.html")
-        System.IO.File.WriteAllText(Site & "/MENU.html", Text.Replace("<a href=""indexmenustyle.htm"">", "<a href=""style/colours.htm"">"))
+        ' A web tool may also write a link in another form, which is passed over.
+        System.IO.File.WriteAllText(Site & "/MENU.html", Text.Replace("<a href=""indexmenustyle.htm"">", "<a href=""style/colours.htm"">") _
+            .Replace("<a href=""indexfilenew.htm"">", "<a href=""indexfilenew.htm"" >"))
         Using Boxes As New BoxCloser, Main As New frmMain(Site & "/MENU.html")
             Main.Show()
             Assert.Equal("style/colours.htm", Find(TreeOf(Main).RootNode, "Menu Style").Url)
@@ -407,6 +409,11 @@ Public Class FileAndTreeTests
             Assert.True(Page.Parent.IsExpanded)
             Click(Main, "View", "Nodes", "Contract")
             Assert.False(Page.Parent.IsExpanded)
+            System.IO.File.Copy(quadaRa.Functions.File.AppPath & "/images/doc1.gif", Site & "/back.gif")
+            Tree.MenuStyle.BackGroundImage = "back.gif"
+            Assert.NotNull(Tree.BackgroundImage)
+            Tree.MenuStyle.BackGroundImage = ""
+            Assert.Null(Tree.BackgroundImage)
             Click(Main, "File", "Close")
         End Using
     End Sub
@@ -422,12 +429,14 @@ Public Class FileAndTreeTests
             Main.Show()
             Dim Tree As MenuTree = TreeOf(Main)
             CType(Tree.RootNode.FirstNode, MenuNode).MouseOverText = "say ""hi"""
+            Tree.MenuProperties.HeadHTML = "<p class=""head"">Our menu</p>"
             Click(Main, "File", "Generate Menu Files")
             Dim Page As String = System.IO.File.ReadAllText(Tree.MenuProperties.WebDirectory & Tree.MenuProperties.GenMenuFileName)
             Assert.Contains("treeData.add(new RootNode(", Page)
             Assert.Contains("""Menu Style""", Page)
             Assert.Contains("indexmenustyle.htm", Page)
             Assert.Contains("say \""hi\""", Page)
+            Assert.Contains("outputFrame.write(""<p class=\""head\"">Our menu</p>"")", Page)
             Assert.DoesNotContain("#STATUS BAR TEXT", Page)
             Click(Main, "File", "Close")
         End Using

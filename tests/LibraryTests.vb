@@ -151,6 +151,9 @@ Public Class LibraryTests
         Back.ReadXML(Out.DocumentElement.FirstChild)
         Assert.Equal(2, Back.Count)
         Assert.Equal("b.htm", CType(Back.Item(2), dtFile).Value)
+        C.Add(New dtFile("c.htm", "htm", ""), "c", C.Item(2), C.Item(1))
+        Assert.Equal("c.htm", CType(C.Item(2), dtFile).Value)
+        Assert.Equal("File (*.htm)|*.htm|All Files (*.*)|*.*", CType(C.Item(2), dtFile).Filter)
         C.Clear()
         Assert.Equal(0, C.Count)
     End Sub
@@ -228,6 +231,14 @@ Public Class LibraryTests
         S.Separator = ";"
         Assert.Equal(1, S.GetInteger)
         Assert.Equal("two", S.GetString)
+        ' A number is read back the same where the decimal mark is a comma.
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Assert.Equal(2.5!, New CSV(CSV.CodeSingle(2.5)).GetSingle)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
     End Sub
 
     <Fact>
@@ -293,6 +304,31 @@ Public Class LibraryTests
         Functions.Arrays.CycleUpElementsInt(A, 2)
         Assert.Equal(New Integer() {3, 4, 1, 2}, A)
     End Sub
+
+    <Fact>
+    Public Sub PackingTakesTheFilesOfAFolderThatHoldsOnlyFolders()
+        Dim Dir As String = NewFolder()
+        System.IO.Directory.CreateDirectory(Dir & "/site/sub")
+        File.WriteAllText(Dir & "/site/sub/page.htm", "text")
+        Using U As New User()
+            Functions.File.Concat("Packing", Dir & "\site", Dir & "\packed.con", New String() {"_themes"})
+            Assert.Equal(0, U.Answered)
+        End Using
+        Assert.Contains("page.htm", File.ReadAllText(Dir & "/packed.con"))
+    End Sub
+
+    <Fact>
+    Public Sub ImageListKeepsOneImageANameWhenAFolderIsReadAgain()
+        Dim Dir As String = NewFolder()
+        File.Copy(Functions.File.AppPath & "/images/doc1.gif", Dir & "/a.gif")
+        File.Copy(Functions.File.AppPath & "/images/foldopen.gif", Dir & "/b.gif")
+        Dim L As New UserImageList
+        L.GetImages(Dir, "*.gif")
+        L.LoadAll()
+        L.GetImages(Dir, "*.gif")
+        L.LoadAll()
+        Assert.Equal(2, L.ImageList.Images.Count)
+    End Sub
 #End Region
 
 #Region "Crypto"
@@ -314,6 +350,11 @@ Public Class LibraryTests
                 Codes &= CSV.CodeInteger(Convert.ToInt32(Hex.Substring(i, 2), 16))
             Next
             Assert.Equal("plain words", Krypto.DecryptStringFromHex(Codes))
+            ' Set up field by field, the default provider codes; with no key nothing is coded.
+            Dim D As New Crypto With {.Source = "default provider", .Key = "k", .Base64 = True}
+            D.EncryptStringToString()
+            Assert.Equal("default provider", New Crypto().DecryptStringToString(D.EncryptedString, "k", True, False, Crypto.CryptoSymmetricProviderEnum.Rijndael))
+            Assert.Null(New Crypto().EncryptStringToString("text", Nothing, True, False, Crypto.CryptoSymmetricProviderEnum.Rijndael))
             Assert.Equal(0, U.Answered)
         End Using
     End Sub

@@ -18,4 +18,10 @@ Public Class ParserTests
         Assert.EndsWith("missing.gif", Lines(1))
     End Sub
 
+    <Fact>
+    Public Sub TagsAreNamedWithoutTheirSlashes()
+        Assert.Equal(galnoRo.HTML.HTMLTags.TypeEnum.BR, New galnoRo.HTML.Tag("<br/>").Type)
+        Assert.True(New galnoRo.HTML.Tag("</p>").Valid)
+    End Sub
+
 End Class
