@@ -1157,10 +1157,17 @@ Public Class MenuNode
         If Me.mNewFlag.Value Then NewFlag = "1"
 
         PrintLine(FileNo, Imagelist & q & "," & Trim(Str(Level)) & "," & q & title & _
-        q_comma_q & URL & q_comma_q & Replace(Replace(Target, "\", "\\"), q, "\" & q) & q_comma_q & OpenName & _
-        q_comma_q & ClosedName & q_comma_q & Replace(Replace(MouseOverText, "\", "\\"), q, "\" & q) & q_comma_q & NewFlag & q & "));")
+        q_comma_q & URL & q_comma_q & ScriptString(Target) & q_comma_q & OpenName & _
+        q_comma_q & ClosedName & q_comma_q & ScriptString(MouseOverText) & q_comma_q & NewFlag & q & "));")
 
     End Sub
+    ''' <summary>
+    ''' Text as it stands inside a double-quoted script string: backslashes are doubled before quotes
+    ''' are escaped, so a trailing "\" cannot end the string.
+    ''' </summary>
+    Friend Shared Function ScriptString(ByVal Text As String) As String
+        Return Replace(Replace(Text, "\", "\\"), QUOTE, "\" & QUOTE)
+    End Function
     ''' <summary>
     ''' Writes one menu-file record: a #Menu, #Folder or #Page tag, the level, then the fields in
     ''' the order Read expects. The bare comma writes an empty field in the slot that Read loads

@@ -1609,7 +1609,7 @@ Namespace ixberoThisApp
                 Line = SubTexT(Line, "#STATUS BAR TEXT", StatusVal)
                 If IncludeWhole Then Line = SubTexT(Line, "// MAKE WHOLE WINDOW", "   if (self != top) top.location = self.location;")
                 If Not (Text = "") Then
-                    Line = SubTexT(Line, "// HEADING INFORMATION", "outputFrame.write(" & Chr(34) & Replace(Replace(Text, "\", "\\"), Chr(34), "\" & Chr(34)) & Chr(34) & ")")
+                    Line = SubTexT(Line, "// HEADING INFORMATION", "outputFrame.write(" & Chr(34) & MenuNode.ScriptString(Text) & Chr(34) & ")")
                 End If
                 Line = SubTexT(Line, "<title>TITLE of FRAME</title>", "<title>" & StatusVal & "</title>")
                 Line = SubTexT(Line, "<TITLE>Menu Designer</TITLE>", "<TITLE>" & StatusVal & "</TITLE>")
